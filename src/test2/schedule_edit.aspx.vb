@@ -281,7 +281,7 @@ Partial Public Class schedule_edit
         dTxt = New TextBox
         dTxt.ID = "txtDitail_2"
         dTxt.Text = Null2Int(rs("Tc_ActDec"))
-        dTxt.Attributes.Add("onChange", "checkIntImupt(document.form1.txtDitail_2)")
+        dTxt.Attributes.Add("onChange", "checkIntInput(document.form1.txtDitail_2)")
         Call getScheuleDetileStile(dTxt, 5)
         tCell.Controls.Add(dTxt)
         tRow.Cells.Add(tCell)
@@ -361,7 +361,7 @@ Partial Public Class schedule_edit
         dTxt = New TextBox
         dTxt.ID = "txtDitail_2"
         dTxt.Text = ""
-        dTxt.Attributes.Add("onChange", "checkIntImupt(document.form1.txtDitail_2)")
+        dTxt.Attributes.Add("onChange", "checkIntInput(document.form1.txtDitail_2)")
         Call getScheuleDetileStile(dTxt, 5)
         tCell.Controls.Add(dTxt)
         tRow.Cells.Add(tCell)
@@ -429,6 +429,7 @@ Partial Public Class schedule_edit
                 tblSchedule.Rows.Add(tRow)
                 tRow = Nothing
             Loop
+            If flg Then tRow = New TableRow : makeScheduleListNew(tRow) : tblSchedule.Rows.Add(tRow)
             cmd.Dispose()
             cn.Close()
             cn.Dispose()
@@ -479,7 +480,7 @@ Partial Public Class schedule_edit
         dTxt.ID = "txtListTF_1"
         dTxt.Text = Null2Time(rs("Tb_TiemFrom1"), "", "")
         Call getScheuleStile(dTxt, 3)
-        dTxt.Attributes.Add("onChange", "checkTimeImput(document.form1.txtListTF_1)")
+        dTxt.Attributes.Add("onChange", "checkTimeInput(document.form1.txtListTF_1)")
         tCell.Controls.Add(dTxt)
         tRow.Cells.Add(tCell)
         dTxt = Nothing
@@ -490,7 +491,7 @@ Partial Public Class schedule_edit
         dTxt = New TextBox
         dTxt.ID = "txtListTT_1"
         dTxt.Text = Null2Time(rs("Tb_TimeTo1"), "", "")
-        dTxt.Attributes.Add("onChange", "checkTimeImput(document.form1.txtListTT_1)")
+        dTxt.Attributes.Add("onChange", "checkTimeInput(document.form1.txtListTT_1)")
         Call getScheuleStile(dTxt, 4)
         tCell.Controls.Add(dTxt)
         tRow.Cells.Add(tCell)
@@ -502,7 +503,7 @@ Partial Public Class schedule_edit
         dTxt = New TextBox
         dTxt.ID = "txtListTF_2"
         dTxt.Text = Null2Time(rs("Tb_TiemFrom2"), "", "")
-        dTxt.Attributes.Add("onChange", "checkTimeImput(document.form1.txtListTF_2)")
+        dTxt.Attributes.Add("onChange", "checkTimeInput(document.form1.txtListTF_2)")
         Call getScheuleStile(dTxt, 5)
         tCell.Controls.Add(dTxt)
         tRow.Cells.Add(tCell)
@@ -514,7 +515,7 @@ Partial Public Class schedule_edit
         dTxt = New TextBox
         dTxt.ID = "txtListTT_2"
         dTxt.Text = Null2Time(rs("Tb_TimeTo2"), "", "")
-        dTxt.Attributes.Add("onChange", "checkTimeImput(document.form1.txtListTT_2)")
+        dTxt.Attributes.Add("onChange", "checkTimeInput(document.form1.txtListTT_2)")
         Call getScheuleStile(dTxt, 6)
         tCell.Controls.Add(dTxt)
         tRow.Cells.Add(tCell)
@@ -526,7 +527,7 @@ Partial Public Class schedule_edit
         dTxt = New TextBox
         dTxt.ID = "txtListTF_3"
         dTxt.Text = Null2Time(rs("Tb_TiemFrom3"), "", "")
-        dTxt.Attributes.Add("onChange", "checkTimeImput(document.form1.txtListTF_3)")
+        dTxt.Attributes.Add("onChange", "checkTimeInput(document.form1.txtListTF_3)")
         Call getScheuleStile(dTxt, 7)
         tCell.Controls.Add(dTxt)
         tRow.Cells.Add(tCell)
@@ -538,7 +539,7 @@ Partial Public Class schedule_edit
         dTxt = New TextBox
         dTxt.ID = "txtListTT_3"
         dTxt.Text = Null2Time(rs("Tb_TimeTo3"), "", "")
-        dTxt.Attributes.Add("onChange", "checkTimeImput(document.form1.txtListTT_3)")
+        dTxt.Attributes.Add("onChange", "checkTimeInput(document.form1.txtListTT_3)")
         Call getScheuleStile(dTxt, 8)
         tCell.Controls.Add(dTxt)
         tRow.Cells.Add(tCell)
