@@ -164,7 +164,6 @@ namespace Test
 
             txtsales.Text = "";
             txtcodigo.MaxLength = 9;
-            txtcodigo.Visible = false;
             txtsales.Enabled = false;
             cmbpay.Enabled = false;
             checkpath();
