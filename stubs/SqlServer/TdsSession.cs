@@ -1,0 +1,393 @@
+// Part of the SQL Server stand-in: one client connection. It answers pre-login and login, runs SQL
+// batches, sp_executesql calls (parameterized commands) and transaction manager requests (begin,
+// commit, rollback) on its own PostgreSQL connection, and sends the results back as SQL Server would.
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.Data.SqlTypes;
+using System.Globalization;
+using System.IO;
+using System.Net.Sockets;
+using System.Text;
+using Npgsql;
+using NpgsqlTypes;
+
+namespace SqlServerStandIn
+{
+    sealed class TdsSession
+    {
+        readonly TcpClient client;
+        readonly NetworkStream net;
+        readonly TdsWriter w;
+        NpgsqlConnection pg;
+        NpgsqlTransaction tx;
+        long txId;
+        Dictionary<string, string> schemaNames = new Dictionary<string, string>();
+
+        public TdsSession(TcpClient client)
+        {
+            this.client = client;
+            net = client.GetStream();
+            w = new TdsWriter(net);
+        }
+
+        public void Run()
+        {
+            try
+            {
+                byte type, status;
+                byte[] data;
+                while (ReadMessage(out type, out status, out data))
+                {
+                    if ((status & 0x08) != 0 && tx != null) EndTransaction(false);
+                    switch (type)
+                    {
+                        case 0x12: PreLogin(); break;
+                        case 0x10: if (!Login(data)) return; break;
+                        case 0x01: Batch(data); break;
+                        case 0x03: Rpc(data); break;
+                        case 0x0E: TransactionRequest(data); break;
+                        case 0x06: w.Done(0xFD, 0x20, 0, 0); w.Send(); break;
+                        default: Fail(new NotSupportedException("TDS message type " + type + " is not supported")); break;
+                    }
+                }
+            }
+            catch (IOException) { }
+            catch (Exception e) { Console.Error.WriteLine("session ended: " + e); }
+            finally
+            {
+                tx?.Dispose();
+                pg?.Dispose();
+                client.Close();
+            }
+        }
+
+        bool ReadMessage(out byte type, out byte status, out byte[] data)
+        {
+            var body = new MemoryStream();
+            type = status = 0;
+            byte[] header = new byte[8];
+            bool first = true;
+            while (true)
+            {
+                if (!ReadFully(header, 8)) { data = null; return false; }
+                if (first) { type = header[0]; status = header[1]; first = false; }
+                int len = (header[2] << 8 | header[3]) - 8;
+                byte[] part = new byte[len];
+                if (!ReadFully(part, len)) { data = null; return false; }
+                body.Write(part, 0, len);
+                if ((header[1] & 0x01) != 0) break;
+            }
+            data = body.ToArray();
+            return true;
+        }
+
+        bool ReadFully(byte[] b, int n)
+        {
+            for (int got = 0; got < n;)
+            {
+                int r = net.Read(b, got, n - got);
+                if (r <= 0) return false;
+                got += r;
+            }
+            return true;
+        }
+
+        void PreLogin()
+        {
+            // VERSION 16.0.2000, ENCRYPTION not supported, no instance, no MARS.
+            w.Bytes(new byte[] {
+                0x00, 0, 21, 0, 6,  0x01, 0, 27, 0, 1,  0x02, 0, 28, 0, 1,  0x04, 0, 29, 0, 1,  0xFF,
+                16, 0, 0x07, 0xD0, 0, 0,  0x02,  0x00,  0x00 });
+            w.Send();
+        }
+
+        bool Login(byte[] d)
+        {
+            int packetSize = BitConverter.ToInt32(d, 8);
+            int dbOffset = BitConverter.ToUInt16(d, 68), dbLength = BitConverter.ToUInt16(d, 70);
+            string database = dbLength > 0 ? Encoding.Unicode.GetString(d, dbOffset, dbLength * 2) : "master";
+            try
+            {
+                pg = new NpgsqlConnection(Program.PgConnectionString);
+                pg.Open();
+                schemaNames = LoadSchemaNames();
+            }
+            catch (Exception e)
+            {
+                w.Error(18456, 14, "Login failed: PostgreSQL is not reachable: " + e.Message);
+                w.Done(0xFD, 0x02, 0, 0);
+                w.Send();
+                return false;
+            }
+            w.EnvChange(1, database, "master");
+            w.EnvChange(7, TdsColumn.Collation, new byte[0]);
+            w.EnvChange(2, "us_english", "");
+            long s = w.Begin(0xAD);
+            w.Byte(1); w.Bytes(new byte[] { 0x74, 0x00, 0x00, 0x04 });
+            w.BVarChar("Microsoft SQL Server"); w.Bytes(new byte[] { 16, 0, 0x07, 0xD0 });
+            w.End(s);
+            w.EnvChange(4, packetSize.ToString(CultureInfo.InvariantCulture), packetSize.ToString(CultureInfo.InvariantCulture));
+            w.Done(0xFD, 0, 0, 0);
+            w.Send();
+            w.PacketSize = packetSize;
+            return true;
+        }
+
+        /// <summary>The schema's own spelling of its names (PostgreSQL gives them back in lower case).</summary>
+        Dictionary<string, string> LoadSchemaNames()
+        {
+            var map = new Dictionary<string, string>();
+            using var cmd = new NpgsqlCommand("SELECT obj_description(oid, 'pg_namespace') FROM pg_namespace WHERE nspname = 'dbo'", pg);
+            if (cmd.ExecuteScalar() is string names)
+                foreach (string n in names.Split(' ', StringSplitOptions.RemoveEmptyEntries))
+                    map.TryAdd(n.ToLowerInvariant(), n);
+            return map;
+        }
+
+        static int SkipHeaders(byte[] d) => BitConverter.ToInt32(d, 0);
+
+        void Batch(byte[] d)
+        {
+            int p = SkipHeaders(d);
+            Execute(Encoding.Unicode.GetString(d, p, d.Length - p), new List<KeyValuePair<string, object>>(), false);
+        }
+
+        void Rpc(byte[] d)
+        {
+            try
+            {
+                int p = SkipHeaders(d);
+                int nameLength = BitConverter.ToUInt16(d, p);
+                string proc;
+                if (nameLength == 0xFFFF) { proc = BitConverter.ToUInt16(d, p + 2) == 10 ? "sp_executesql" : "#" + BitConverter.ToUInt16(d, p + 2); p += 4; }
+                else { proc = Encoding.Unicode.GetString(d, p + 2, nameLength * 2); p += 2 + nameLength * 2; }
+                if (!proc.Equals("sp_executesql", StringComparison.OrdinalIgnoreCase))
+                    throw new NotSupportedException("Could not find stored procedure '" + proc + "'.");
+                p += 2; // option flags
+                var ps = new List<KeyValuePair<string, object>>();
+                while (p < d.Length)
+                {
+                    int n = d[p];
+                    string name = Encoding.Unicode.GetString(d, p + 1, n * 2);
+                    p += 1 + n * 2 + 1; // name, status flags
+                    ps.Add(new KeyValuePair<string, object>(name, ReadValue(d, ref p)));
+                }
+                string sql = (string)ps[0].Value;
+                ps.RemoveRange(0, Math.Min(2, ps.Count)); // @stmt, @params
+                Execute(sql, ps, true);
+            }
+            catch (Exception e) { Fail(e); }
+        }
+
+        /// <summary>Reads one parameter value: TYPE_INFO then the value, as the client sends them.</summary>
+        static object ReadValue(byte[] d, ref int p)
+        {
+            byte t = d[p++];
+            switch (t)
+            {
+                case 0x26: case 0x68: case 0x6D: case 0x6E: case 0x6F: case 0x24:
+                {
+                    p++; // max length
+                    int len = d[p++];
+                    int at = p; p += len;
+                    if (len == 0) return DBNull.Value;
+                    switch (t)
+                    {
+                        case 0x26: return len == 1 ? d[at] : len == 2 ? BitConverter.ToInt16(d, at) : len == 4 ? BitConverter.ToInt32(d, at) : (object)BitConverter.ToInt64(d, at);
+                        case 0x68: return d[at] != 0;
+                        case 0x6D: return len == 4 ? BitConverter.ToSingle(d, at) : (object)BitConverter.ToDouble(d, at);
+                        case 0x6E: return len == 4 ? BitConverter.ToInt32(d, at) / 10000m : ((long)BitConverter.ToInt32(d, at) << 32 | BitConverter.ToUInt32(d, at + 4)) / 10000m;
+                        case 0x6F:
+                            return len == 4
+                                ? new DateTime(1900, 1, 1).AddDays(BitConverter.ToUInt16(d, at)).AddMinutes(BitConverter.ToUInt16(d, at + 2))
+                                : new DateTime(1900, 1, 1).AddDays(BitConverter.ToInt32(d, at)).AddTicks((long)Math.Round(BitConverter.ToUInt32(d, at + 4) * 100000.0 / 3));
+                        default: return new Guid(new ReadOnlySpan<byte>(d, at, 16));
+                    }
+                }
+                case 0x6A: case 0x6C:
+                {
+                    p++; byte precision = d[p++], scale = d[p++];
+                    int len = d[p++];
+                    int at = p; p += len;
+                    if (len == 0) return DBNull.Value;
+                    var parts = new int[4];
+                    for (int i = 0; i < (len - 1) / 4; i++) parts[i] = BitConverter.ToInt32(d, at + 1 + i * 4);
+                    return new SqlDecimal(precision, scale, d[at] == 1, parts).Value;
+                }
+                case 0xE7: case 0xEF: case 0xA7: case 0xAF: case 0xA5: case 0xAD:
+                {
+                    int max = BitConverter.ToUInt16(d, p); p += 2;
+                    bool text = t != 0xA5 && t != 0xAD, unicode = t == 0xE7 || t == 0xEF;
+                    if (text) p += 5; // collation
+                    byte[] b;
+                    if (max == 0xFFFF)
+                    {
+                        long total = BitConverter.ToInt64(d, p); p += 8;
+                        if (total == -1) return DBNull.Value;
+                        var ms = new MemoryStream();
+                        for (int chunk; (chunk = BitConverter.ToInt32(d, p)) != 0; p += chunk) { p += 4; ms.Write(d, p, chunk); }
+                        p += 4;
+                        b = ms.ToArray();
+                    }
+                    else
+                    {
+                        int len = BitConverter.ToUInt16(d, p); p += 2;
+                        if (len == 0xFFFF) return DBNull.Value;
+                        b = new byte[len]; Array.Copy(d, p, b, 0, len); p += len;
+                    }
+                    return !text ? b : unicode ? Encoding.Unicode.GetString(b) : (object)Encoding.Latin1.GetString(b);
+                }
+                case 0x28: case 0x29: case 0x2A:
+                {
+                    int scale = t == 0x28 ? 0 : d[p++];
+                    int len = d[p++];
+                    int at = p; p += len;
+                    if (len == 0) return DBNull.Value;
+                    int timeLen = t == 0x28 ? 0 : t == 0x29 ? len : len - 3;
+                    long time = 0;
+                    for (int i = timeLen - 1; i >= 0; i--) time = time << 8 | d[at + i];
+                    var tod = TimeSpan.FromTicks(time * (long)Math.Pow(10, 7 - scale));
+                    if (t == 0x29) return tod;
+                    int days = d[at + timeLen] | d[at + timeLen + 1] << 8 | d[at + timeLen + 2] << 16;
+                    return DateTime.MinValue.AddDays(days).Add(tod);
+                }
+                default:
+                    throw new NotSupportedException("Parameter type 0x" + t.ToString("X2") + " is not supported");
+            }
+        }
+
+        void TransactionRequest(byte[] d)
+        {
+            try
+            {
+                int p = SkipHeaders(d);
+                int request = BitConverter.ToUInt16(d, p);
+                switch (request)
+                {
+                    case 5: // begin
+                        if (tx != null) throw new InvalidOperationException("A transaction is already open.");
+                        IsolationLevel level = d[p + 2] switch
+                        {
+                            1 => IsolationLevel.ReadUncommitted,
+                            3 => IsolationLevel.RepeatableRead,
+                            4 => IsolationLevel.Serializable,
+                            5 => IsolationLevel.Snapshot,
+                            _ => IsolationLevel.ReadCommitted,
+                        };
+                        tx = pg.BeginTransaction(level);
+                        w.EnvChange(8, BitConverter.GetBytes(++txId), new byte[0]);
+                        break;
+                    case 7: // commit
+                    case 8: // rollback
+                        if (tx == null) throw new InvalidOperationException("There is no open transaction.");
+                        EndTransaction(request == 7);
+                        w.EnvChange(request == 7 ? 9 : 10, new byte[0], BitConverter.GetBytes(txId));
+                        break;
+                    default:
+                        throw new NotSupportedException("Transaction request " + request + " is not supported");
+                }
+                w.Done(0xFD, 0, 0, 0);
+                w.Send();
+            }
+            catch (Exception e) { Fail(e); }
+        }
+
+        void EndTransaction(bool commit)
+        {
+            NpgsqlTransaction t = tx;
+            tx = null;
+            try { if (commit) t.Commit(); else t.Rollback(); }
+            finally { t.Dispose(); }
+        }
+
+        void Execute(string sql, List<KeyValuePair<string, object>> ps, bool rpc)
+        {
+            var results = new List<(TdsColumn[] Columns, List<object[]> Rows)>();
+            int affected;
+            try
+            {
+                sql = SqlTranslator.Statement(sql);
+                using var cmd = new NpgsqlCommand(sql, pg, tx);
+                foreach (var kv in ps) cmd.Parameters.Add(Parameter(kv.Key, kv.Value));
+                using (NpgsqlDataReader r = cmd.ExecuteReader())
+                {
+                    do
+                    {
+                        if (r.FieldCount == 0) continue;
+                        var rows = new List<object[]>();
+                        while (r.Read())
+                        {
+                            var row = new object[r.FieldCount];
+                            r.GetValues(row);
+                            rows.Add(row);
+                        }
+                        var cols = new TdsColumn[r.FieldCount];
+                        for (int i = 0; i < cols.Length; i++)
+                            cols[i] = TdsColumn.For(ColumnName(r.GetName(i), sql), r.GetFieldType(i), rows, i);
+                        results.Add((cols, rows));
+                    } while (r.NextResult());
+                    affected = r.RecordsAffected;
+                }
+            }
+            catch (Exception e)
+            {
+                Fail(e, rpc);
+                return;
+            }
+
+            int done = rpc ? 0xFF : 0xFD;
+            foreach (var (cols, rows) in results)
+            {
+                w.Byte(0x81); w.UShort(cols.Length);
+                foreach (TdsColumn c in cols) c.WriteMeta(w);
+                foreach (object[] row in rows)
+                {
+                    w.Byte(0xD1);
+                    for (int i = 0; i < cols.Length; i++) cols[i].WriteValue(w, row[i]);
+                }
+                w.Done(done, 0x11, 0xC1, rows.Count);
+            }
+            if (results.Count == 0 && affected >= 0) w.Done(done, 0x11, 0xC3, affected);
+            if (rpc) { w.Byte(0x79); w.Int(0); w.Done(0xFE, 0, 0xE0, 0); }
+            else w.Done(0xFD, 0, 0, 0);
+            w.Send();
+        }
+
+        /// <summary>Values go to PostgreSQL as untyped text, so that it converts them as SQL Server would
+        /// (a string compared with a datetime column is read as a date).</summary>
+        static NpgsqlParameter Parameter(string name, object v)
+        {
+            var p = new NpgsqlParameter { ParameterName = name.TrimStart('@') };
+            if (v is byte[]) { p.NpgsqlDbType = NpgsqlDbType.Bytea; p.Value = v; return p; }
+            p.NpgsqlDbType = NpgsqlDbType.Unknown;
+            p.Value = v switch
+            {
+                DBNull => DBNull.Value,
+                bool b => b ? "1" : "0",
+                DateTime dt => dt.ToString("yyyy-MM-dd HH:mm:ss.FFFFFFF", CultureInfo.InvariantCulture),
+                IFormattable f => f.ToString(null, CultureInfo.InvariantCulture),
+                _ => v.ToString(),
+            };
+            return p;
+        }
+
+        /// <summary>PostgreSQL folds names to lower case: give them back as the schema or the statement spells them.</summary>
+        string ColumnName(string name, string sql)
+        {
+            if (name == "?column?") return "";
+            if (name != name.ToLowerInvariant()) return name;
+            if (schemaNames.TryGetValue(name, out string n)) return n;
+            return SqlTranslator.SpellingIn(sql, name) ?? name;
+        }
+
+        void Fail(Exception e, bool rpc = false)
+        {
+            int number = e is PostgresException pe && pe.SqlState == "23505" ? 2627 : 50000;
+            string message = e is PostgresException p ? p.MessageText : e.Message;
+            w.Error(number, 16, message);
+            w.Done(rpc ? 0xFE : 0xFD, 0x02, 0, 0);
+            w.Send();
+        }
+    }
+}
