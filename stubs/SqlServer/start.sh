@@ -9,7 +9,7 @@
 # - with SCHEMA.sql (SQL Server DDL, batches split by GO): loads it into a fresh schema "dbo", which
 #   drops every table and row of the last load (run it again to start the tests from a clean slate);
 # - starts the stand-in in the background on 127.0.0.1:$SQLSERVER_STANDIN_PORT (default 14330),
-#   unless it already listens there, and waits until it does. Log: stubs/SqlServer/bin/standin.log.
+#   unless it already listens there, and waits until it does. Log: stubs/SqlServer/bin/standin-PORT.log.
 #
 # Connection string for SqlClient: Data Source=127.0.0.1,14330;Initial Catalog=test2;User ID=sa;Password=x
 # (any user and password are accepted). Types: int stays int, nvarchar/varchar text, datetime timestamp
@@ -38,15 +38,15 @@ export SQLSERVER_STANDIN_PG="Host=127.0.0.1;Port=$pgport;Username=test2;Password
 listening() { (exec 3<>"/dev/tcp/127.0.0.1/$port") 2>/dev/null; }
 if ! listening || [ ! -f bin/standin/SqlServer.dll ]; then
   # Runs from its own copy, so that a later build of the solution does not write over a running program.
-  dotnet build -c Release -v q -nologo >/dev/null
+  dotnet build -c Release -v q -nologo -clp:ErrorsOnly
   rm -rf bin/standin && cp -r bin/Release/net10.0 bin/standin
 fi
 if [ -n "$schema" ]; then
   dotnet bin/standin/SqlServer.dll --load-schema "$schema"
 fi
 if ! listening; then
-  SQLSERVER_STANDIN_PORT=$port nohup dotnet bin/standin/SqlServer.dll >bin/standin.log 2>&1 &
+  SQLSERVER_STANDIN_PORT=$port nohup dotnet bin/standin/SqlServer.dll >bin/standin-$port.log 2>&1 &
   for _ in $(seq 60); do listening && break; sleep 0.5; done
-  listening || { cat bin/standin.log; echo "SQL Server stand-in did not start" >&2; exit 1; }
+  listening || { cat bin/standin-$port.log; echo "SQL Server stand-in did not start" >&2; exit 1; }
 fi
 echo "SQL Server stand-in on 127.0.0.1:$port (PostgreSQL $ver/$name on port $pgport)"
