@@ -5,7 +5,7 @@
 <body>
 <form id="form1" runat="server">
   <h3>タスクマスタ</h3>
-  <asp:GridView ID="gvTask" runat="server" DataSourceID="test" />
+  <asp:GridView ID="gvTask" runat="server" DataSourceID="test" EnableViewState="false" />
   <asp:SqlDataSource ID="test" runat="server" ConnectionString="<%$ ConnectionStrings:a2zConnectionString %>"
       SelectCommand="SELECT MA_ID FROM Ma_Task order by 1" />
   <p><asp:Button ID="cmdNew" runat="server" Text="新規" />
