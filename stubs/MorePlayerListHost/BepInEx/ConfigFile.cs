@@ -12,6 +12,7 @@ namespace BepInEx.Configuration
 {
     public class ConfigFile
     {
+        private readonly string configFilePath;
         private readonly BepInPlugin owner;
         private readonly List<ConfigEntryBase> entries = new List<ConfigEntryBase>();
         // "section\nkey" -> value as written in the file, for entries not bound yet.
@@ -19,7 +20,7 @@ namespace BepInEx.Configuration
 
         public ConfigFile(string configPath, BepInPlugin ownerMetadata)
         {
-            ConfigFilePath = configPath;
+            configFilePath = configPath;
             owner = ownerMetadata;
             if (!File.Exists(configPath))
                 return;
@@ -36,8 +37,6 @@ namespace BepInEx.Configuration
                 }
             }
         }
-
-        public string ConfigFilePath { get; }
 
         public ConfigEntry<T> Bind<T>(string section, string key, T defaultValue, string description)
         {
@@ -59,7 +58,7 @@ namespace BepInEx.Configuration
             return entry;
         }
 
-        public void Save()
+        internal void Save()
         {
             var text = new StringBuilder();
             text.AppendLine($"## Settings file was created by plugin {owner.Name} v{owner.Version}");
@@ -81,8 +80,8 @@ namespace BepInEx.Configuration
                 foreach (var kv in unbound.Where(kv => kv.Key.Split('\n')[0] == section))
                     text.AppendLine().AppendLine($"{kv.Key.Split('\n')[1]} = {kv.Value}");
             }
-            Directory.CreateDirectory(Path.GetDirectoryName(Path.GetFullPath(ConfigFilePath)));
-            File.WriteAllText(ConfigFilePath, text.ToString());
+            Directory.CreateDirectory(Path.GetDirectoryName(Path.GetFullPath(configFilePath)));
+            File.WriteAllText(configFilePath, text.ToString());
         }
 
         private static object Parse(string text, Type type)
