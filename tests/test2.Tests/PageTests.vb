@@ -1,0 +1,165 @@
+Imports System.Globalization
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+' The jobs of the schedule web app, through the pages as nginx and fastcgi-mono-server4 serve them
+' (started by .ci/run with the seed data of src/test2/db/schema.sql).
+Public Class PageTests
+
+    Private Shared ReadOnly Today As Date = Date.Today
+
+    ' Opens the list, presses the day's 新規 and returns the new schedule's id (the edit page is open).
+    Private Shared Function NewSchedule(ByVal s As WebSession, ByVal day As Integer) As Integer
+        s.Open("schedule_list.aspx")
+        s.Click("5_" & Today.Year & "_" & Today.Month & "_" & day)
+        Dim m = Regex.Match(s.Url.Query, "mode=3&id=(\d+)&account=1$")
+        Assert.True(m.Success, s.Url.ToString)
+        Return CInt(m.Groups(1).Value)
+    End Function
+
+    Private Shared Function EditUrl(ByVal id As Integer) As String
+        Return "schedule_edit.aspx?mode=3&id=" & id & "&account=1"
+    End Function
+
+    <Theory>
+    <InlineData("schedule_list.aspx")>
+    <InlineData("schedule_edit.aspx?mode=3&id=1&account=1")>
+    <InlineData("master_task.aspx")>
+    <InlineData("master_taskditail.aspx")>
+    Public Sub WithoutSessionEveryPageShowsTheErrorPage(ByVal page As String)
+        Dim html = New WebSession().Open(page)
+        Assert.Contains("<title>エラー</title>", html)
+        Assert.Contains("href=""login.aspx""", html)
+    End Sub
+
+    ' One row per day with its weekday (1 = Sunday ... 7 = Saturday, shown as 日 ... 土).
+    Private Shared Sub AssertMonth(ByVal s As WebSession, ByVal month As Date)
+        Assert.Equal(month.ToString("yyyy/MM"), s.Label("lblCurrentMonth1"))
+        Assert.Equal(month.ToString("yyyy/MM"), s.Label("lblCurrentMonth2"))
+        Dim rows = Regex.Matches(s.Html, "<span[^>]*>(.)</span><input type=""submit"" name=""5_(\d+)_(\d+)_(\d+)""")
+        Assert.Equal(Date.DaysInMonth(month.Year, month.Month), rows.Count)
+        For Each r As Match In rows
+            Dim d As New Date(CInt(r.Groups(2).Value), CInt(r.Groups(3).Value), CInt(r.Groups(4).Value))
+            Assert.Equal(month.Month, d.Month)
+            Assert.Equal("日月火水木金土"(d.DayOfWeek), r.Groups(1).Value(0))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ScheduleListShowsTheMonthDayByDayAndMovesBetweenMonths()
+        Dim s = WebSession.SignedIn(1)
+        s.Open("schedule_list.aspx")
+        Assert.Contains("山田 太郎", s.Label("lblMemberName"))
+        AssertMonth(s, Today)
+        s.Click("cmdNext")
+        AssertMonth(s, Today.AddMonths(1))
+        s.Click("cmdPrevious2")
+        s.Click("cmdPrevious")
+        AssertMonth(s, Today.AddMonths(-1))
+        s.Click("cmdClose")
+        Assert.Contains("window.close()", s.Html)
+    End Sub
+
+    <Fact>
+    Public Sub NewOnADayCreatesTheScheduleWithItsMemberAndOpensTheEditPage()
+        Dim s = WebSession.SignedIn(1)
+        Dim id = NewSchedule(s, 10)
+        Assert.Equal(New Date(Today.Year, Today.Month, 10).ToString("yyyy/MM/dd"), s.Field("txtDate"))
+        Assert.Equal("仮登録", s.Label("lblStatus"))
+        Assert.True(s.HasButton("リスト編集_1"))
+        s.Open("schedule_list.aspx")
+        Assert.Contains("href='" & EditUrl(id) & "'", s.Html)
+    End Sub
+
+    <Fact>
+    Public Sub MemberRowsEditUpdateCancelAddAndDeleteButNeverTheLast()
+        Dim s = WebSession.SignedIn(1)
+        s.Open(EditUrl(NewSchedule(s, 11)))
+        s.Click("リスト編集_1")
+        s.Click("リスト更新_1", "txtListTF_1", "9:30", "txtListTT_1", "12:00", "txtListMemo_1", "打合せ")
+        Assert.Contains(">9:30<", s.Html)
+        Assert.Contains(">12:0<", s.Html)
+        Assert.Contains(">打合せ<", s.Html)
+        s.Click("リスト編集_1")
+        Assert.Equal("9:30", s.Field("txtListTF_1"))
+        s.Click("リストキャンセル_1")
+        Assert.False(s.HasButton("リスト更新_1"))
+
+        s.Click("リスト編集_1")
+        s.Click("リスト削除_1")
+        Assert.Contains("alert('予定表にはメンバーデータが一行以上必要です。')", s.Html)
+        Assert.True(s.HasButton("リスト編集_1"))
+
+        s.Click("5", "lstListMember_1", "2", "txtListTF_1", "13:00", "txtListMemo_1", "応援")
+        Assert.True(s.HasButton("リスト編集_2"))
+        Assert.Contains(">応援<", s.Html)
+        s.Click("リスト編集_1")
+        s.Click("リスト削除_1")
+        Assert.False(s.HasButton("リスト編集_1"))
+        Assert.True(s.HasButton("リスト編集_2"))
+    End Sub
+
+    <Fact>
+    Public Sub DetailRowsAddEditUpdateCancelAndDelete()
+        Dim s = WebSession.SignedIn(1)
+        s.Open(EditUrl(NewSchedule(s, 12)))
+        s.Click("明細追加", "lstDitailMember_1", "1", "lstDitailAct_1", "2", "txtDitail_1", "資料作成", "txtDitail_2", "1500")
+        Assert.Contains(">作業<", s.Html)
+        Assert.Contains(">資料作成<", s.Html)
+        Assert.Contains(">1,500<", s.Html)
+        s.Click("明細編集_1_1")
+        Assert.Equal("2", s.Field("lstDitailAct_1"))
+        s.Click("明細更新_1_1", "lstDitailAct_1", "3", "txtDitail_1", "資料修正", "txtDitail_2", "20")
+        Assert.Contains(">報告<", s.Html)
+        Assert.Contains(">資料修正<", s.Html)
+        Assert.Contains(">20<", s.Html)
+        s.Click("明細編集_1_1")
+        s.Click("明細キャンセル")
+        Assert.False(s.HasButton("明細更新_1_1"))
+        s.Click("明細編集_1_1")
+        s.Click("明細削除_1_1")
+        Assert.False(s.HasButton("明細編集_1_1"))
+        Assert.DoesNotContain(">資料修正<", s.Html)
+    End Sub
+
+    <Fact>
+    Public Sub HeaderTemporaryAndFinalRegistrationDeleteAndBack()
+        Dim s = WebSession.SignedIn(1)
+        Dim id = NewSchedule(s, 13)
+        s.Change("lstTask", "2")
+        Assert.Equal("客先訪問", s.Label("lblTaskSubTitle"))
+        s.Click("cmdTmp", "txtMemo", "客先へ")
+        Assert.Contains("alert('仮登録が完了しました')", s.Html)
+        s.Open(EditUrl(id))
+        Assert.Equal("仮登録", s.Label("lblStatus"))
+        Assert.Equal("2", s.Field("lstTask"))
+        Assert.Equal("客先へ", s.Field("txtMemo"))
+        s.Click("cmdUpdate")
+        Assert.Contains("alert('登録が完了しました')", s.Html)
+        s.Open(EditUrl(id))
+        Assert.Equal("登録", s.Label("lblStatus"))
+        s.Click("cmdBack")
+        Assert.EndsWith("/schedule_list.aspx", s.Url.AbsolutePath)
+        Assert.Contains("href='" & EditUrl(id) & "'", s.Html)
+
+        s.Open(EditUrl(id))
+        s.Click("cmdDel")
+        Assert.Contains("tblScheduleList", s.Html)
+        Assert.DoesNotContain("href='" & EditUrl(id) & "'", s.Html)
+    End Sub
+
+    <Theory>
+    <InlineData("master_task.aspx")>
+    <InlineData("master_taskditail.aspx")>
+    Public Sub MasterNewAddsTheNextIdAndBackGoesToTheMenu(ByVal page As String)
+        Dim s = WebSession.SignedIn(1)
+        s.Open(page)
+        Dim ids = Function() Regex.Matches(s.Html, "<tr>\s*<td>(\d+)</td>").Cast(Of Match).Select(Function(m) CInt(m.Groups(1).Value)).ToList()
+        Dim before = ids()
+        Assert.NotEmpty(before)
+        s.Click("cmdNew")
+        Assert.Equal(before.Concat({before.Max() + 1}), ids())
+        s.Click("cmdBack")
+        Assert.EndsWith("/master_menu.aspx", s.Url.AbsolutePath)
+    End Sub
+End Class
