@@ -9,12 +9,19 @@ run=/tmp/test2-host
 mkdir -p "$run"
 running() { [ -f "$1" ] && kill -0 "$(cat "$1")" 2>/dev/null; }
 
-dotnet build "$root/App.vbproj" -c Release -v q -nologo -clp:ErrorsOnly
+dotnet build "$root/App.vbproj" -c Release -v q -nologo -clp:"ErrorsOnly;NoSummary"
 
+# A server left from another copy of the repository is replaced.
+if running "$run/fastcgi.pid" && [ "$(cat "$run/root" 2>/dev/null)" != "$root" ]; then
+  kill "$(cat "$run/fastcgi.pid")"
+  for _ in $(seq 1 20); do running "$run/fastcgi.pid" || break; sleep 0.5; done
+  ! running "$run/fastcgi.pid" || { kill -9 "$(cat "$run/fastcgi.pid")"; sleep 1; }
+fi
 if ! running "$run/fastcgi.pid"; then
   nohup fastcgi-mono-server4 --applications=/:"$root" --socket=tcp:127.0.0.1:9088 \
     --logfile="$run/fastcgi.log" --loglevels=Standard >"$run/fastcgi.out" 2>&1 </dev/null &
   echo $! > "$run/fastcgi.pid"
+  echo "$root" > "$run/root"
 fi
 
 sed "s|@ROOT@|$root|" "$here/nginx-site.conf" > "$run/site.conf"
