@@ -4,8 +4,8 @@ using MySql.Data.MySqlClient;
 
 namespace Test
 {
-    // The program's MySQL access (connection string "Ruta" in App.config). Every call follows
-    // OpenConnection() and closes the connection again when done.
+    // The program's MySQL access (connection string "Ruta" in App.config). Each call closes the
+    // connection when done; Insert opens it itself, as parseCSV calls it right after a Select.
     class DBConnect
     {
         private MySqlConnection connection;
@@ -40,6 +40,7 @@ namespace Test
 
         public void Insert(string query)
         {
+            OpenConnection();
             try
             {
                 using (MySqlCommand cmd = new MySqlCommand(query, connection))
