@@ -1,8 +1,6 @@
 // Part of the SQL Server stand-in: TDS packets and the tokens of SQL Server's responses
 // (login acknowledgement, environment changes, column metadata, rows, errors, done).
 using System;
-using System.Collections.Generic;
-using System.Data.SqlTypes;
 using System.IO;
 using System.Text;
 
@@ -80,33 +78,13 @@ namespace SqlServerStandIn
     sealed class TdsColumn
     {
         public string Name;
-        public Type Type;
-        public int Size;       // INTN/FLTN length
-        public int Scale;      // DECIMALN scale
+        public Type Type; // int, DateTime or string: the schema's int, datetime and nvarchar
 
         static readonly DateTime Base = new DateTime(1900, 1, 1);
 
-        public static TdsColumn For(string name, Type type, List<object[]> rows, int index)
+        public static TdsColumn For(string name, Type type)
         {
-            var c = new TdsColumn { Name = name, Type = type == typeof(DateOnly) ? typeof(DateTime) : type };
-            if (type == typeof(long))
-            {
-                // PostgreSQL's COUNT and SUM are bigint where SQL Server's are int.
-                c.Size = 4;
-                foreach (object[] r in rows)
-                    if (r[index] is long l && (l > int.MaxValue || l < int.MinValue)) c.Size = 8;
-            }
-            else if (type == typeof(decimal))
-            {
-                foreach (object[] r in rows)
-                    if (r[index] is decimal d) c.Scale = Math.Max(c.Scale, new SqlDecimal(d).Scale);
-            }
-            else if (type == typeof(int) || type == typeof(float)) c.Size = 4;
-            else if (type == typeof(short)) c.Size = 2;
-            else if (type == typeof(double)) c.Size = 8;
-            else if (type != typeof(bool) && c.Type != typeof(DateTime) && type != typeof(Guid) && type != typeof(byte[]))
-                c.Type = typeof(string);
-            return c;
+            return new TdsColumn { Name = name, Type = type == typeof(int) || type == typeof(DateTime) ? type : typeof(string) };
         }
 
         public void WriteMeta(TdsWriter w)
@@ -114,23 +92,18 @@ namespace SqlServerStandIn
             w.Int(0);          // user type
             w.UShort(0x0009);  // nullable, updateable unknown
             if (Type == typeof(string)) { w.Byte(0xE7); w.UShort(0xFFFF); w.Bytes(Collation); }
-            else if (Type == typeof(byte[])) { w.Byte(0xA5); w.UShort(0xFFFF); }
             else if (Type == typeof(DateTime)) { w.Byte(0x6F); w.Byte(8); }
-            else if (Type == typeof(bool)) { w.Byte(0x68); w.Byte(1); }
-            else if (Type == typeof(Guid)) { w.Byte(0x24); w.Byte(16); }
-            else if (Type == typeof(decimal)) { w.Byte(0x6A); w.Byte(17); w.Byte(38); w.Byte(Scale); }
-            else if (Type == typeof(double) || Type == typeof(float)) { w.Byte(0x6D); w.Byte(Size); }
-            else { w.Byte(0x26); w.Byte(Size); }
+            else { w.Byte(0x26); w.Byte(4); }
             w.BVarChar(Name);
         }
 
         public void WriteValue(TdsWriter w, object v)
         {
             bool isNull = v == null || v is DBNull;
-            if (Type == typeof(string) || Type == typeof(byte[]))
+            if (Type == typeof(string))
             {
                 if (isNull) { w.Long(-1); return; }
-                byte[] b = v as byte[] ?? Encoding.Unicode.GetBytes(v as string ?? Convert.ToString(v, System.Globalization.CultureInfo.InvariantCulture));
+                byte[] b = Encoding.Unicode.GetBytes(Convert.ToString(v, System.Globalization.CultureInfo.InvariantCulture));
                 w.Long(b.Length);
                 if (b.Length > 0) { w.Int(b.Length); w.Bytes(b); }
                 w.Int(0);
@@ -139,28 +112,13 @@ namespace SqlServerStandIn
             if (isNull) { w.Byte(0); return; }
             if (Type == typeof(DateTime))
             {
-                DateTime d = v is DateOnly o ? o.ToDateTime(TimeOnly.MinValue) : (DateTime)v;
+                DateTime d = (DateTime)v;
                 int days = (int)(d.Date - Base).TotalDays;
                 long ticks = (long)Math.Round(d.TimeOfDay.Ticks / 100000.0 * 3);
                 if (ticks >= 25920000) { days++; ticks = 0; }
                 w.Byte(8); w.Int(days); w.Int((int)ticks);
             }
-            else if (Type == typeof(bool)) { w.Byte(1); w.Byte((bool)v ? 1 : 0); }
-            else if (Type == typeof(Guid)) { w.Byte(16); w.Bytes(((Guid)v).ToByteArray()); }
-            else if (Type == typeof(decimal))
-            {
-                SqlDecimal d = SqlDecimal.ConvertToPrecScale(new SqlDecimal((decimal)v), 38, Scale);
-                w.Byte(17); w.Byte(d.IsPositive ? 1 : 0);
-                foreach (int part in d.Data) w.Int(part);
-            }
-            else if (Type == typeof(double)) { w.Byte(8); w.Long(BitConverter.DoubleToInt64Bits((double)v)); }
-            else if (Type == typeof(float)) { w.Byte(4); w.Int(BitConverter.SingleToInt32Bits((float)v)); }
-            else
-            {
-                long l = Convert.ToInt64(v);
-                w.Byte(Size);
-                if (Size == 2) w.UShort((int)l); else if (Size == 4) w.Int((int)l); else w.Long(l);
-            }
+            else { w.Byte(4); w.Int((int)v); }
         }
 
         /// <summary>SQL_Latin1_General_CP1_CI_AS.</summary>

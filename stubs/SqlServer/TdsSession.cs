@@ -4,7 +4,6 @@
 using System;
 using System.Collections.Generic;
 using System.Data;
-using System.Data.SqlTypes;
 using System.Globalization;
 using System.IO;
 using System.Net.Sockets;
@@ -180,81 +179,18 @@ namespace SqlServerStandIn
             catch (Exception e) { Fail(e); }
         }
 
-        /// <summary>Reads one parameter value: TYPE_INFO then the value, as the client sends them.</summary>
+        /// <summary>Reads one parameter value: TYPE_INFO then the value, as the client sends them.
+        /// The statement, its declarations and the web app's values are all NVARCHAR.</summary>
         static object ReadValue(byte[] d, ref int p)
         {
             byte t = d[p++];
-            switch (t)
-            {
-                case 0x26: case 0x68: case 0x6D: case 0x6E: case 0x6F: case 0x24:
-                {
-                    p++; // max length
-                    int len = d[p++];
-                    int at = p; p += len;
-                    if (len == 0) return DBNull.Value;
-                    switch (t)
-                    {
-                        case 0x26: return len == 1 ? d[at] : len == 2 ? BitConverter.ToInt16(d, at) : len == 4 ? BitConverter.ToInt32(d, at) : (object)BitConverter.ToInt64(d, at);
-                        case 0x68: return d[at] != 0;
-                        case 0x6D: return len == 4 ? BitConverter.ToSingle(d, at) : (object)BitConverter.ToDouble(d, at);
-                        case 0x6E: return len == 4 ? BitConverter.ToInt32(d, at) / 10000m : ((long)BitConverter.ToInt32(d, at) << 32 | BitConverter.ToUInt32(d, at + 4)) / 10000m;
-                        case 0x6F:
-                            return len == 4
-                                ? new DateTime(1900, 1, 1).AddDays(BitConverter.ToUInt16(d, at)).AddMinutes(BitConverter.ToUInt16(d, at + 2))
-                                : new DateTime(1900, 1, 1).AddDays(BitConverter.ToInt32(d, at)).AddTicks((long)Math.Round(BitConverter.ToUInt32(d, at + 4) * 100000.0 / 3));
-                        default: return new Guid(new ReadOnlySpan<byte>(d, at, 16));
-                    }
-                }
-                case 0x6A: case 0x6C:
-                {
-                    p++; byte precision = d[p++], scale = d[p++];
-                    int len = d[p++];
-                    int at = p; p += len;
-                    if (len == 0) return DBNull.Value;
-                    var parts = new int[4];
-                    for (int i = 0; i < (len - 1) / 4; i++) parts[i] = BitConverter.ToInt32(d, at + 1 + i * 4);
-                    return new SqlDecimal(precision, scale, d[at] == 1, parts).Value;
-                }
-                case 0xE7: case 0xEF: case 0xA7: case 0xAF: case 0xA5: case 0xAD:
-                {
-                    int max = BitConverter.ToUInt16(d, p); p += 2;
-                    bool text = t != 0xA5 && t != 0xAD, unicode = t == 0xE7 || t == 0xEF;
-                    if (text) p += 5; // collation
-                    byte[] b;
-                    if (max == 0xFFFF)
-                    {
-                        long total = BitConverter.ToInt64(d, p); p += 8;
-                        if (total == -1) return DBNull.Value;
-                        var ms = new MemoryStream();
-                        for (int chunk; (chunk = BitConverter.ToInt32(d, p)) != 0; p += chunk) { p += 4; ms.Write(d, p, chunk); }
-                        p += 4;
-                        b = ms.ToArray();
-                    }
-                    else
-                    {
-                        int len = BitConverter.ToUInt16(d, p); p += 2;
-                        if (len == 0xFFFF) return DBNull.Value;
-                        b = new byte[len]; Array.Copy(d, p, b, 0, len); p += len;
-                    }
-                    return !text ? b : unicode ? Encoding.Unicode.GetString(b) : (object)Encoding.Latin1.GetString(b);
-                }
-                case 0x28: case 0x29: case 0x2A:
-                {
-                    int scale = t == 0x28 ? 0 : d[p++];
-                    int len = d[p++];
-                    int at = p; p += len;
-                    if (len == 0) return DBNull.Value;
-                    int timeLen = t == 0x28 ? 0 : t == 0x29 ? len : len - 3;
-                    long time = 0;
-                    for (int i = timeLen - 1; i >= 0; i--) time = time << 8 | d[at + i];
-                    var tod = TimeSpan.FromTicks(time * (long)Math.Pow(10, 7 - scale));
-                    if (t == 0x29) return tod;
-                    int days = d[at + timeLen] | d[at + timeLen + 1] << 8 | d[at + timeLen + 2] << 16;
-                    return DateTime.MinValue.AddDays(days).Add(tod);
-                }
-                default:
-                    throw new NotSupportedException("Parameter type 0x" + t.ToString("X2") + " is not supported");
-            }
+            if (t != 0xE7) throw new NotSupportedException("Parameter type 0x" + t.ToString("X2") + " is not supported");
+            p += 2 + 5; // max length, collation
+            int len = BitConverter.ToUInt16(d, p);
+            p += 2;
+            if (len == 0xFFFF) return DBNull.Value;
+            p += len;
+            return Encoding.Unicode.GetString(d, p - len, len);
         }
 
         void TransactionRequest(byte[] d)
@@ -307,7 +243,6 @@ namespace SqlServerStandIn
             int affected;
             try
             {
-                sql = SqlTranslator.Statement(sql);
                 using var cmd = new NpgsqlCommand(sql, pg, tx);
                 foreach (var kv in ps) cmd.Parameters.Add(Parameter(kv.Key, kv.Value));
                 using (NpgsqlDataReader r = cmd.ExecuteReader())
@@ -324,7 +259,7 @@ namespace SqlServerStandIn
                         }
                         var cols = new TdsColumn[r.FieldCount];
                         for (int i = 0; i < cols.Length; i++)
-                            cols[i] = TdsColumn.For(ColumnName(r.GetName(i), sql), r.GetFieldType(i), rows, i);
+                            cols[i] = TdsColumn.For(ColumnName(r.GetName(i), sql), r.GetFieldType(i));
                         results.Add((cols, rows));
                     } while (r.NextResult());
                     affected = r.RecordsAffected;
@@ -358,18 +293,8 @@ namespace SqlServerStandIn
         /// (a string compared with a datetime column is read as a date).</summary>
         static NpgsqlParameter Parameter(string name, object v)
         {
-            var p = new NpgsqlParameter { ParameterName = name.TrimStart('@') };
-            if (v is byte[]) { p.NpgsqlDbType = NpgsqlDbType.Bytea; p.Value = v; return p; }
-            p.NpgsqlDbType = NpgsqlDbType.Unknown;
-            p.Value = v switch
-            {
-                DBNull => DBNull.Value,
-                bool b => b ? "1" : "0",
-                DateTime dt => dt.ToString("yyyy-MM-dd HH:mm:ss.FFFFFFF", CultureInfo.InvariantCulture),
-                IFormattable f => f.ToString(null, CultureInfo.InvariantCulture),
-                _ => v.ToString(),
-            };
-            return p;
+            // Untyped: PostgreSQL reads the string as the type it is compared with (a date, say).
+            return new NpgsqlParameter { ParameterName = name.TrimStart('@'), NpgsqlDbType = NpgsqlDbType.Unknown, Value = v };
         }
 
         /// <summary>PostgreSQL folds names to lower case: give them back as the schema or the statement spells them.</summary>

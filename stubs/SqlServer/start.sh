@@ -6,14 +6,14 @@
 #
 # - starts Debian's PostgreSQL cluster (as the postgres user) and makes role and database test2
 #   (password test2);
-# - with SCHEMA.sql (SQL Server DDL, batches split by GO): loads it into a fresh schema "dbo", which
+# - with SCHEMA.sql (SQL Server DDL): loads it into a fresh schema "dbo", which
 #   drops every table and row of the last load (run it again to start the tests from a clean slate);
 # - starts the stand-in in the background on 127.0.0.1:$SQLSERVER_STANDIN_PORT (default 14330),
 #   unless it already listens there, and waits until it does. Log: stubs/SqlServer/bin/standin-PORT.log.
 #
 # Connection string for SqlClient: Data Source=127.0.0.1,14330;Initial Catalog=test2;User ID=sa;Password=x
 # (any user and password are accepted). Types: int stays int, nvarchar/varchar text, datetime timestamp
-# (read back as DateTime), bit becomes smallint.
+# (read back as DateTime).
 set -euo pipefail
 schema=${1:+$(realpath "$1")}
 cd "$(dirname "$0")"
