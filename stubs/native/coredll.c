@@ -1,19 +1,11 @@
 /* Stand-in for the handheld's native CoreDll.dll (power manager): only PowerPolicyNotify, which
-   Route Management calls to hold the device in unattended mode while it synchronizes. Built by the
-   build with gcc as libCoreDll.so, which Mono's DllImport("CoreDll.dll") finds beside the program. */
+   Route Management calls to hold the device in unattended mode while it synchronizes; there is no
+   power management here, so it only answers that it succeeded. Built by the build with gcc as
+   libCoreDll.so, which Mono's DllImport("CoreDll.dll") finds beside the program. */
 #include <stdint.h>
-
-#define PPN_UNATTENDEDMODE 3
-
-static int unattended; /* how many callers hold unattended mode */
 
 int32_t PowerPolicyNotify(int32_t dwMessage, int32_t onOrOff)
 {
-    if (dwMessage != PPN_UNATTENDEDMODE)
-        return 0;
-    if (onOrOff)
-        unattended++;
-    else if (unattended > 0)
-        unattended--;
+    (void)dwMessage; (void)onOrOff;
     return 1;
 }
