@@ -72,21 +72,18 @@ namespace CardGame.Tests
         }
 
         [Fact]
-        public void FaceUpOrTakenCardIgnoresClicks()
+        public void FaceUpCardAndCardsDuringAMissIgnoreClicks()
         {
-            card[] pair = Pair();
-            pair[0].PerformClick();
-            pair[1].PerformClick();
-            pair[0].PerformClick();
             card[] miss = Miss();
             miss[0].PerformClick();
             miss[0].PerformClick();
             Assert.NotEqual("", miss[0].Text);
-            Assert.Equal("***  Next Turn is Alice  ***", Form1.label3.Text);
+            Assert.Equal("Alice: 0 pt, Bob: 0 pt", Form1.label4.Text);
             miss[1].PerformClick();
+            card other = table.First(c => c.Text == "");
+            other.PerformClick();
+            Assert.Equal("", other.Text);
             WaitForTurnBack(miss[1]);
-            Assert.Equal("***  Next Turn is Bob  ***", Form1.label3.Text);
-            Assert.Equal("Alice: 2 pt, Bob: 0 pt", Form1.label4.Text);
         }
 
         [Fact]

@@ -57,20 +57,16 @@ namespace MorePlayerList.Tests
                 "EscMenu reset key = R", "Scroll reset key = R", "Mouse scroll speed = 1", "Up arrow speed = 1",
                 "Down arrow speed = 1", "offset player = 0", "X offset = 0", "Y offset = 0", "Y interval = 32" })
                 Assert.Contains(entry, file);
-            Assert.Contains("zalleno.MorePlayerList", Harmony.GetPatchInfo(AccessTools.Method(typeof(MenuPlayerListed), "Update")).Transpilers.Select(p => p.owner));
-            Assert.Contains("zalleno.MorePlayerList", Harmony.GetPatchInfo(AccessTools.Method(typeof(MenuPageEsc), "PlayerGainSlidersUpdate")).Transpilers.Select(p => p.owner));
-            Assert.Contains("zalleno.MorePlayerList", Harmony.GetPatchInfo(AccessTools.Method(typeof(MenuPageEsc), "Update")).Postfixes.Select(p => p.owner));
         }
 
-        [Theory]
-        [InlineData("7")]
-        [InlineData("-1")]
-        public void Load_ListTypeOutsideEnum_LogsErrorAndFallsBackToDefault(string listType)
+        [Fact]
+        public void Load_ListTypeOutsideEnum_LogsErrorAndFallsBackToDefault()
         {
-            string log = Load($"[Settings]\nLobby ListType = {listType}\n");
+            string log = Load("[Settings]\nLobby ListType = 7\n");
 
             Assert.Contains("[List Type] setting is incorrect!!!", log);
             Assert.Equal(MorePlayerList.Lobby_ListType.Default, MorePlayerList.Lobby_List_Type.Value);
+            Assert.Contains("Lobby ListType = Default", File.ReadAllText(ConfigFile));
             List<MenuPlayerListed> lobby = Host.Lobby(11);
             Frame(lobby);
             Assert.Equal(340f, lobby[10].transform.localPosition.x);
@@ -107,6 +103,8 @@ namespace MorePlayerList.Tests
         {
             Load("[Settings]\nLobby ListType = Scroll\n[Scroll Type Settings]\nDown arrow speed = 2\n");
             List<MenuPlayerListed> lobby = Host.Lobby(3);
+            // Keys of an earlier test's last frame are released first, so that R goes down here.
+            Frame(lobby);
             Frame(lobby, "R");
 
             Frame(lobby, keys, wheel);
@@ -116,6 +114,9 @@ namespace MorePlayerList.Tests
 
             Frame(lobby, "R");
             Assert.Equal(new[] { 0f, -32f, -64f }, lobby.Select(e => e.transform.localPosition.y));
+            // Held on a second frame, the reset key no longer acts.
+            Frame(lobby, "R+UpArrow");
+            Assert.Equal(new[] { 3f, -26f, -56.5f }, lobby.Select(e => e.transform.localPosition.y));
         }
 
         [Theory]

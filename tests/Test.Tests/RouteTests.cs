@@ -20,14 +20,20 @@ namespace Test.Tests
             saved = File.Exists(DataFile) ? File.ReadAllText(DataFile) : null;
             File.WriteAllText(DataFile, "");
             Environment.SetEnvironmentVariable("GPS_POSITION", "19.5 -99.25");
-            Db("DELETE FROM clientes WHERE Codigo LIKE 'TK0%'");
-            Db("DELETE FROM visitas WHERE Codigo LIKE 'TK0%' OR Codigo LIKE 'TU0%'");
-            Db("DELETE FROM viserror WHERE Codigo LIKE 'TK0%' OR Codigo LIKE 'TU0%'");
+            DeleteTestRows();
         }
 
         public void Dispose()
         {
             if (saved == null) File.Delete(DataFile); else File.WriteAllText(DataFile, saved);
+            DeleteTestRows();
+        }
+
+        static void DeleteTestRows()
+        {
+            Db("DELETE FROM clientes WHERE Codigo LIKE 'TK0%'");
+            Db("DELETE FROM visitas WHERE Codigo LIKE 'TK0%' OR Codigo LIKE 'TU0%'");
+            Db("DELETE FROM viserror WHERE Codigo LIKE 'TK0%' OR Codigo LIKE 'TU0%'");
         }
 
         static long Db(string sql, params object[] values)
@@ -171,13 +177,14 @@ namespace Test.Tests
                 s.Click("button2");
                 Assert.Equal(new[] { "Synchronization Complete" }, s.Messages);
                 Assert.StartsWith(DateTime.Now.ToString("MM/dd/yyyy"), s.Get<Label>("lblLastSyncDate").Text);
-
-                File.WriteAllText(DataFile, Visits);
-                s.Form.parseCSV();
                 Assert.Equal(1, Db("SELECT COUNT(*) FROM visitas WHERE Codigo=@p0 AND Ruta=@p1 AND Venta=@p2 AND Pago=@p3 AND AcctId=@p4", "TK001QA01", "RT1", "80", "Cash", "QA01"));
                 Assert.Equal(1, Db("SELECT COUNT(*) FROM viserror WHERE Codigo=@p0 AND Ruta=@p1 AND Prefijo=@p2", "TU003QA02", "RT2", "TU003"));
                 Assert.Equal(1, Db("SELECT COUNT(*) FROM viserror WHERE Codigo=@p0 AND Ruta=@p1", "TU004QZ99", "WRG"));
                 Assert.Equal(0, Db("SELECT COUNT(*) FROM visitas WHERE Codigo LIKE 'TU0%'") + Db("SELECT COUNT(*) FROM viserror WHERE Codigo LIKE 'TK0%'"));
+
+                File.WriteAllText(DataFile, Visits);
+                s.Form.parseCSV();
+                Assert.Equal(3, Db("SELECT COUNT(*) FROM visitas WHERE Codigo LIKE 'T_0%'") + Db("SELECT COUNT(*) FROM viserror WHERE Codigo LIKE 'T_0%'"));
             }
         }
 
@@ -195,7 +202,7 @@ namespace Test.Tests
                 using (Screen s = new Screen())
                 {
                     s.Get<TabControl>("tabControl2").SelectedIndex = 1;
-                s.Click("button2");
+                    s.Click("button2");
                     Assert.Contains("Unable to connect", s.Messages.First());
                     Assert.Equal("Synchronization Complete", s.Messages.Last());
                     Assert.Equal(3, Lines().Length);
