@@ -1670,7 +1670,7 @@ Partial Public Class schedule_edit
             rs = cmd.ExecuteReader()
 
             If rs.Read() Then
-                lblTaskSubTitle.Text = getTaskSubTitle(Null2Int(rs("Ta_TaskId")))
+                lblTaskSubTitle.Text = Null2ZRS(DLookUp("Ma_SubTitle", "Ma_Task", "Ma_Id = " & Null2Int(rs("Ta_TaskId"))))
                 lblStatus.Text = getStatusName(Null2Int(rs("Ta_Status")), 2)
                 ' lblApploval
                 lblApploval.Visible = False
@@ -1719,7 +1719,7 @@ Partial Public Class schedule_edit
         Dim sSript As String
 
         sSript = "<script type='text/javascript' >"
-        sSript = sSript & "alert('" & msg.Replace("'", "") & "');"
+        sSript = sSript & "alert('" & msg.Replace("'", "").Replace(vbCr, "").Replace(vbLf, "\n") & "');"
         sSript = sSript & "</script>"
         Response.Write(sSript)
 
