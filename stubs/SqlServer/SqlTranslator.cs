@@ -1,9 +1,10 @@
 // Part of the SQL Server stand-in: the little translation from SQL Server's dialect that PostgreSQL
-// needs. Statements are handed on as they are; the schema's DDL gets PostgreSQL's names for SQL
-// Server's types.
+// needs. Statements are handed on as they are, but for SQL Server's NULL order in ORDER BY; the
+// schema's DDL gets PostgreSQL's names for SQL Server's types.
 using System;
 using System.Collections.Generic;
 using System.IO;
+using System.Linq;
 using System.Text;
 using System.Text.RegularExpressions;
 using Npgsql;
@@ -34,11 +35,6 @@ namespace SqlServerStandIn
                     end = sql.IndexOf('\n', i);
                     if (end < 0) end = sql.Length;
                 }
-                else if (string.CompareOrdinal(sql, i, "/*", 0, 2) == 0)
-                {
-                    end = sql.IndexOf("*/", i + 2, StringComparison.Ordinal);
-                    end = end < 0 ? sql.Length : end + 2;
-                }
                 if (end < 0) { i++; continue; }
                 sb.Append(f(sql.Substring(code, i - code))).Append(sql, i, end - i);
                 code = i = end;
@@ -46,11 +42,12 @@ namespace SqlServerStandIn
             return sb.Append(f(sql.Substring(code))).ToString();
         }
 
-        /// <summary>How sql spells the name that PostgreSQL gave back in lower case (an alias, say).</summary>
+        /// <summary>How the select list of sql spells the name that PostgreSQL gave back in lower case.</summary>
         public static string SpellingIn(string sql, string lower)
         {
             string found = null;
-            OutsideLiterals(sql, s =>
+            Match list = Regex.Match(sql, @"\bselect\b(.*?)\bfrom\b", I | RegexOptions.Singleline);
+            OutsideLiterals(list.Success ? list.Groups[1].Value : sql, s =>
             {
                 foreach (Match m in Regex.Matches(s, @"\b[A-Za-z_][A-Za-z0-9_]*\b"))
                     if (found == null && m.Value.ToLowerInvariant() == lower) found = m.Value;
@@ -58,6 +55,15 @@ namespace SqlServerStandIn
             });
             return found;
         }
+
+        /// <summary>SQL Server sorts NULLs first in ascending order and last in descending order.</summary>
+        public static string NullOrder(string sql) => OutsideLiterals(sql, s =>
+            Regex.Replace(s, @"(\border\s+by\s+)([^;)]*)", m => m.Groups[1].Value + string.Join(",",
+                m.Groups[2].Value.Split(',').Select(item =>
+                {
+                    string t = item.TrimEnd();
+                    return t + (Regex.IsMatch(t, @"\bdesc$", I) ? " NULLS LAST" : " NULLS FIRST") + item.Substring(t.Length);
+                })), I));
 
         static string Ddl(string s)
         {

@@ -78,13 +78,14 @@ namespace SqlServerStandIn
     sealed class TdsColumn
     {
         public string Name;
-        public Type Type; // int, DateTime or string: the schema's int, datetime and nvarchar
+        public Type Type; // int, DateTime or string: the schema's int, datetime and nvarchar, and COUNT's int
 
         static readonly DateTime Base = new DateTime(1900, 1, 1);
 
         public static TdsColumn For(string name, Type type)
         {
-            return new TdsColumn { Name = name, Type = type == typeof(int) || type == typeof(DateTime) ? type : typeof(string) };
+            // PostgreSQL's COUNT is a 64-bit integer; SQL Server's is int.
+            return new TdsColumn { Name = name, Type = type == typeof(long) ? typeof(int) : type == typeof(int) || type == typeof(DateTime) ? type : typeof(string) };
         }
 
         public void WriteMeta(TdsWriter w)
@@ -115,10 +116,9 @@ namespace SqlServerStandIn
                 DateTime d = (DateTime)v;
                 int days = (int)(d.Date - Base).TotalDays;
                 long ticks = (long)Math.Round(d.TimeOfDay.Ticks / 100000.0 * 3);
-                if (ticks >= 25920000) { days++; ticks = 0; }
                 w.Byte(8); w.Int(days); w.Int((int)ticks);
             }
-            else { w.Byte(4); w.Int((int)v); }
+            else { w.Byte(4); w.Int(Convert.ToInt32(v)); }
         }
 
         /// <summary>SQL_Latin1_General_CP1_CI_AS.</summary>

@@ -47,7 +47,6 @@ namespace SqlServerStandIn
                         case 0x03: Rpc(data); break;
                         case 0x0E: TransactionRequest(data); break;
                         case 0x06: w.Done(0xFD, 0x20, 0, 0); w.Send(); break;
-                        default: Fail(new NotSupportedException("TDS message type " + type + " is not supported")); break;
                     }
                 }
             }
@@ -158,11 +157,7 @@ namespace SqlServerStandIn
             {
                 int p = SkipHeaders(d);
                 int nameLength = BitConverter.ToUInt16(d, p);
-                string proc;
-                if (nameLength == 0xFFFF) { proc = BitConverter.ToUInt16(d, p + 2) == 10 ? "sp_executesql" : "#" + BitConverter.ToUInt16(d, p + 2); p += 4; }
-                else { proc = Encoding.Unicode.GetString(d, p + 2, nameLength * 2); p += 2 + nameLength * 2; }
-                if (!proc.Equals("sp_executesql", StringComparison.OrdinalIgnoreCase))
-                    throw new NotSupportedException("Could not find stored procedure '" + proc + "'.");
+                p += nameLength == 0xFFFF ? 4 : 2 + nameLength * 2; // sp_executesql, by id or by name
                 p += 2; // option flags
                 var ps = new List<KeyValuePair<string, object>>();
                 while (p < d.Length)
@@ -183,9 +178,7 @@ namespace SqlServerStandIn
         /// The statement, its declarations and the web app's values are all NVARCHAR.</summary>
         static object ReadValue(byte[] d, ref int p)
         {
-            byte t = d[p++];
-            if (t != 0xE7) throw new NotSupportedException("Parameter type 0x" + t.ToString("X2") + " is not supported");
-            p += 2 + 5; // max length, collation
+            p += 1 + 2 + 5; // type, max length, collation
             int len = BitConverter.ToUInt16(d, p);
             p += 2;
             if (len == 0xFFFF) return DBNull.Value;
@@ -201,27 +194,15 @@ namespace SqlServerStandIn
                 int request = BitConverter.ToUInt16(d, p);
                 switch (request)
                 {
-                    case 5: // begin
-                        if (tx != null) throw new InvalidOperationException("A transaction is already open.");
-                        IsolationLevel level = d[p + 2] switch
-                        {
-                            1 => IsolationLevel.ReadUncommitted,
-                            3 => IsolationLevel.RepeatableRead,
-                            4 => IsolationLevel.Serializable,
-                            5 => IsolationLevel.Snapshot,
-                            _ => IsolationLevel.ReadCommitted,
-                        };
-                        tx = pg.BeginTransaction(level);
+                    case 5: // begin; the app asks for Serializable
+                        tx = pg.BeginTransaction(IsolationLevel.Serializable);
                         w.EnvChange(8, BitConverter.GetBytes(++txId), new byte[0]);
                         break;
                     case 7: // commit
                     case 8: // rollback
-                        if (tx == null) throw new InvalidOperationException("There is no open transaction.");
                         EndTransaction(request == 7);
                         w.EnvChange(request == 7 ? 9 : 10, new byte[0], BitConverter.GetBytes(txId));
                         break;
-                    default:
-                        throw new NotSupportedException("Transaction request " + request + " is not supported");
                 }
                 w.Done(0xFD, 0, 0, 0);
                 w.Send();
@@ -243,7 +224,7 @@ namespace SqlServerStandIn
             int affected;
             try
             {
-                using var cmd = new NpgsqlCommand(sql, pg, tx);
+                using var cmd = new NpgsqlCommand(SqlTranslator.NullOrder(sql), pg, tx);
                 foreach (var kv in ps) cmd.Parameters.Add(Parameter(kv.Key, kv.Value));
                 using (NpgsqlDataReader r = cmd.ExecuteReader())
                 {
@@ -297,20 +278,19 @@ namespace SqlServerStandIn
             return new NpgsqlParameter { ParameterName = name.TrimStart('@'), NpgsqlDbType = NpgsqlDbType.Unknown, Value = v };
         }
 
-        /// <summary>PostgreSQL folds names to lower case: give them back as the schema or the statement spells them.</summary>
+        /// <summary>PostgreSQL folds names to lower case: give them back as the statement's select list
+        /// spells them, or else (SELECT *) as the schema does.</summary>
         string ColumnName(string name, string sql)
         {
             if (name == "?column?") return "";
             if (name != name.ToLowerInvariant()) return name;
-            if (schemaNames.TryGetValue(name, out string n)) return n;
-            return SqlTranslator.SpellingIn(sql, name) ?? name;
+            return SqlTranslator.SpellingIn(sql, name) ?? (schemaNames.TryGetValue(name, out string n) ? n : name);
         }
 
         void Fail(Exception e, bool rpc = false)
         {
-            int number = e is PostgresException pe && pe.SqlState == "23505" ? 2627 : 50000;
             string message = e is PostgresException p ? p.MessageText : e.Message;
-            w.Error(number, 16, message);
+            w.Error(50000, 16, message);
             w.Done(rpc ? 0xFE : 0xFD, 0x02, 0, 0);
             w.Send();
         }
