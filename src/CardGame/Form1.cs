@@ -37,7 +37,7 @@ namespace CardGame
             // A total of 52 means all 26 pairs are gone.
             if (p[0] + p[1] == 52)
             { // when all 52 cards have been taken
-                MessageBox.Show(p[0] > p[1] ? N[0] + " WON !!!" : N[1] + " WON !!!"
+                MessageBox.Show(p[0] == p[1] ? "DRAW !!!" : p[0] > p[1] ? N[0] + " WON !!!" : N[1] + " WON !!!"
                 );
                 Application.Exit(); // if all disabled then End (全部無効化されたらApp終了)
                 // Return so the labels are not touched after Exit.

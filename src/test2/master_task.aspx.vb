@@ -28,7 +28,7 @@ Public Class master_task
             Call ExecuteSQL(strSql, "")
 
             'reload data in a gridview control
-            gvTask.UpdateRow(10, False)
+            gvTask.DataBind()
 
         Catch ex As Exception
             ' Any failure is swallowed and the page shows no message.

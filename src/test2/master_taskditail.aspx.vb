@@ -29,7 +29,7 @@ Public Class master_taskditail
             Call ExecuteSQL(strSql, "")
 
             'reload data in a gridview control
-            gvTask.UpdateRow(10, False)
+            gvTask.DataBind()
 
 
         Catch ex As Exception

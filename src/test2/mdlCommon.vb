@@ -378,7 +378,7 @@ Module mdlCommon
 
         If Not IsNothing(v) And Not IsDBNull(v) Then
             If IsDate(v) Then
-                res = DirectCast(v, Date).Hour & ":" & DirectCast(v, Date).Minute
+                res = CDate(v).ToString("H:mm")
             Else
                 res = ""
             End If
@@ -485,6 +485,7 @@ Module mdlCommon
 
         If getMemberName2CMB(cmb) Then
             cmb.SelectedValue = MemberId
+            Return True
         End If
 
     End Function
@@ -554,6 +555,7 @@ Module mdlCommon
 
         If getScheduleMemberName2CMB(cmb, Account, ScheduleId) Then
             cmb.SelectedValue = MemberId
+            Return True
         End If
 
     End Function
@@ -626,6 +628,7 @@ Module mdlCommon
 
         If getActName2CMB(cmb) Then
             cmb.SelectedValue = ActId
+            Return True
         End If
 
     End Function

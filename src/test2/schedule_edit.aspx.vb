@@ -108,6 +108,9 @@ Partial Public Class schedule_edit
                 tblScheduleDitail.Rows.Add(tRow)
                 tRow = Nothing
             End If
+            cmd.Dispose()
+            cn.Close()
+            cn.Dispose()
         Catch ex As Exception
             JMsgBox("予定明細リスト作成中にエラーが発生しました。" & vbCrLf & _
                     ex.Message.Replace("'", ""))
@@ -1556,7 +1559,8 @@ Partial Public Class schedule_edit
                 JMsgBox("スケジュール明細データの削除中にエラーが発生しました。" & vbCrLf & ex.Message.Replace("'", ""))
             End Try
         Finally
-            ViewState("memberId") = "0"
+            ViewState("listmemberId") = "0"
+            ViewState("listSubId") = "0"
         End Try
 
         Call makeScheduleList()
@@ -1682,6 +1686,9 @@ Partial Public Class schedule_edit
                 txtDate.Text = Null2Time(rs("Ta_Date"), "yyyy/MM/dd")
                 txtMemo.Text = Null2ZRS(rs("Ta_Memo"))
             End If
+            cmd.Dispose()
+            cn.Close()
+            cn.Dispose()
         Catch ex As Exception
             JMsgBox("スケジュールデータ取得中にエラーが発生しました。" & vbCrLf & ex.Message.Replace("'", ""))
         End Try

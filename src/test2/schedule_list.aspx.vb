@@ -78,7 +78,7 @@ Public Class schedule_list
             ' gives ((1 + 2) Mod 7) + 1 = 4.
             weekNo = ((dayCounter + (StartWeek - 1)) Mod 7) + 1
 
-            writeWeekTr(weekNo)
+            writeWeekTr(weekNo, tr)
             weekNameStr = getWeekName(weekNo)
             ' Slot 0 is never filled. Entries start at index 1, so UBound(schData) > 0 means the
             ' day has at least one entry.
@@ -151,7 +151,7 @@ Public Class schedule_list
                     ' HTML-encoded before being joined into the label's markup.
                     stxt &= "<b>" & Server.HtmlEncode(schData(i).MemberName) & "</b> " & schData(i).taskTime & " " & Server.HtmlEncode(schData(i).ScheduleMemo) & " " & Server.HtmlEncode(schData(i).taskDetail) & "<br />"
                 Next
-                Lbl.Text = stxt.Substring(0, stxt.Length - 6)
+                stxt = stxt.Substring(0, stxt.Length - 6)
             Else
                 stxt = "&nbsp"
             End If
@@ -395,25 +395,25 @@ Public Class schedule_list
 
     End Function
 
-    Private Sub writeWeekTr(ByRef week As Long)
+    Private Sub writeWeekTr(ByRef week As Long, ByRef tr As TableRow)
 
         Select Case week
             Case 1
-                Response.Write("<tr class='monthTrSun'>" & vbNewLine)
+                tr.CssClass = "monthTrSun"
             Case 2
-                Response.Write("<tr class='monthTrMon'>" & vbNewLine)
+                tr.CssClass = "monthTrMon"
             Case 3
-                Response.Write("<tr class='monthTrTue'>" & vbNewLine)
+                tr.CssClass = "monthTrTue"
             Case 4
-                Response.Write("<tr class='monthTrWed'>" & vbNewLine)
+                tr.CssClass = "monthTrWed"
             Case 5
-                Response.Write("<tr class='monthTrThu'>" & vbNewLine)
+                tr.CssClass = "monthTrThu"
             Case 6
-                Response.Write("<tr class='monthTrFri'>" & vbNewLine)
+                tr.CssClass = "monthTrFri"
             Case 7
-                Response.Write("<tr class='monthTrSat'>" & vbNewLine)
+                tr.CssClass = "monthTrSat"
             Case Else
-                Response.Write("<tr>" & vbNewLine)
+                tr.CssClass = ""
         End Select
     End Sub
     Private Function getWeekName(ByRef WeekNo As Integer) As String

@@ -86,8 +86,10 @@ namespace CardGame.Tests
             WaitForTurnBack(miss[1]);
         }
 
-        [Fact]
-        public void LastPairShowsWinnerAndExits()
+        [Theory]
+        [InlineData(26, "Alice WON !!!")]
+        [InlineData(13, "DRAW !!!")]
+        public void LastPairShowsWinnerOrDrawAndExits(int pairsBeforeMiss, string message)
         {
             string shown = null;
             Timer closer = new Timer { Interval = 100 };
@@ -101,10 +103,19 @@ namespace CardGame.Tests
             };
             closer.Start();
             for (int i = 0; i < 26; i++)
+            {
+                if (i == pairsBeforeMiss)
+                {
+                    card[] miss = Miss();
+                    miss[0].PerformClick();
+                    miss[1].PerformClick();
+                    WaitForTurnBack(miss[1]);
+                }
                 foreach (card c in Pair()) c.PerformClick();
+            }
             closer.Dispose();
-            Assert.Equal(52, Form1.p[0]);
-            Assert.Contains("Alice WON !!!", shown);
+            Assert.Equal(2 * pairsBeforeMiss, Form1.p[0]);
+            Assert.Contains(message, shown);
             Assert.True(form.IsDisposed || !form.Visible);
         }
     }

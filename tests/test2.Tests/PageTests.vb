@@ -43,7 +43,7 @@ Public Class PageTests
     ' The list's row of a day of this month.
     Private Shared Function DayRow(ByVal s As WebSession, ByVal day As Integer) As String
         Dim button = "name=""5_" & Today.Year & "_" & Today.Month & "_" & day & """"
-        Return WebUtility.HtmlDecode(Regex.Match(s.Html, "<tr>(?:(?!</tr>).)*" & button & "(?:(?!</tr>).)*</tr>", RegexOptions.Singleline).Value)
+        Return WebUtility.HtmlDecode(Regex.Match(s.Html, "<tr[^>]*>(?:(?!</tr>).)*" & button & "(?:(?!</tr>).)*</tr>", RegexOptions.Singleline).Value)
     End Function
 
     Private Shared Function EditUrl(ByVal id As Integer) As String
@@ -78,6 +78,7 @@ Public Class PageTests
     Public Sub ScheduleListShowsTheMonthDayByDayAndMovesBetweenMonths()
         Dim s = WebSession.SignedIn(1)
         s.Open("schedule_list.aspx")
+        Assert.StartsWith("<!DOCTYPE html>", s.Html.TrimStart())
         Assert.Contains("山田 太郎", s.Label("lblMemberName"))
         AssertMonth(s, Today)
         s.Click("cmdNext")
@@ -107,7 +108,7 @@ Public Class PageTests
         s.Click("リスト編集_1")
         s.Click("リスト更新_1", "txtListTF_1", "9:30", "txtListTT_1", "12:00", "txtListTF_2", "13:15", "txtListTT_2", "15:30", "txtListMemo_1", "打合せ")
         Assert.Contains(">9:30<", s.Html)
-        Assert.Contains(">12:0<", s.Html)
+        Assert.Contains(">12:00<", s.Html)
         Assert.Contains(">打合せ<", s.Html)
         s.Click("リスト編集_1")
         Assert.Equal("9:30", s.Field("txtListTF_1"))
