@@ -8,13 +8,13 @@ namespace CardGame
     public class Form1 : Form
     {
         /// <summary>
-        /// turn is 0 or 1 and indexes both p and N.
+        /// turn is 0 or 1 and indexes both score and playerName.
         /// </summary>
         public static int turn = 0;
-        public static int[] p = new int[2]; // score  [0]:name1 / [1]:name2
-        public static string[] N = new string[2]; // playerName [0]:name1 / [1]:name2
-        public static System.Windows.Forms.Label label3;
-        public static System.Windows.Forms.Label label4;
+        public static int[] score = new int[2]; // [0]:name1 / [1]:name2
+        public static string[] playerName = new string[2]; // [0]:name1 / [1]:name2
+        public static System.Windows.Forms.Label turnLabel;
+        public static System.Windows.Forms.Label scoreLabel;
 
         private System.ComponentModel.IContainer components;
         private System.Windows.Forms.Button button1;
@@ -27,38 +27,35 @@ namespace CardGame
         public Form1() { InitializeComponent(); }
 
         /// <summary>
-        /// n is added to turn mod 2: 1 passes the turn, 0 keeps it. n2 counts pairs taken, worth 2
-        /// points each.
+        /// turnStep is added to turn mod 2: 1 passes the turn, 0 keeps it. pairs counts pairs taken,
+        /// worth 2 points each.
         /// </summary>
-        public static void display(int n, int n2)
+        public static void display(int turnStep, int pairs)
         {
             // The points go to the current player before turn can change.
-            p[turn] += 2 * n2; // score update
+            score[turn] += 2 * pairs;
             // A total of 52 means all 26 pairs are gone.
-            if (p[0] + p[1] == 52)
+            if (score[0] + score[1] == 52)
             { // when all 52 cards have been taken
-                MessageBox.Show(p[0] == p[1] ? "DRAW !!!" : p[0] > p[1] ? N[0] + " WON !!!" : N[1] + " WON !!!"
+                MessageBox.Show(score[0] == score[1] ? "DRAW !!!" : score[0] > score[1] ? playerName[0] + " WON !!!" : playerName[1] + " WON !!!"
                 );
                 Application.Exit(); // if all disabled then End (全部無効化されたらApp終了)
                 // Return so the labels are not touched after Exit.
                 return;
             }
-            else turn = (turn + n) % 2; {
-                // This block runs only while the game continues, because the finished branch
-                // returns above.
-                label3.Text = Convert.ToString("***  Next Turn is " + N[turn] + "  ***");
-                label4.Text = Convert.ToString(N[0] + ": " + p[0] + " pt, " + N[1] + ": " + p[1] + " pt");
-            }
+            turn = (turn + turnStep) % 2;
+            turnLabel.Text = "***  Next Turn is " + playerName[turn] + "  ***";
+            scoreLabel.Text = playerName[0] + ": " + score[0] + " pt, " + playerName[1] + ": " + score[1] + " pt";
         }
 
         private void button1_Click(object sender, EventArgs e)
         {
-            N[0] = Convert.ToString(textBox1.Text); // 名前の準備
-            N[1] = Convert.ToString(textBox2.Text); //ゲーム開始時のみ必要な処理なため、ここで一回実行する
+            playerName[0] = textBox1.Text; // 名前の準備
+            playerName[1] = textBox2.Text; //ゲーム開始時のみ必要な処理なため、ここで一回実行する
             // display needs these static aliases to reach the labels, so it must not run before
             // START is clicked.
-            label3 = label1;
-            label4 = label2;
+            turnLabel = label1;
+            scoreLabel = label2;
             button1.Hide();
             textBox1.Hide();
             textBox2.Hide();
@@ -79,12 +76,12 @@ namespace CardGame
                 c.playingCard[i].Left = 30 * (i % 13) + 20; // groupの処理 x axis direction
                 c.playingCard[i].Top = 50 * (i / 13) + 80; // groupの処理 y axis direction
             }
-            label3.Location = new System.Drawing.Point(30, 20);
-            label4.Location = new System.Drawing.Point(30, 50);
-            label3.Text = Convert.ToString("***  Next Turn is " + N[0] + "  ***");
-            label4.Text = Convert.ToString(N[0] + ": " + p[0] + " pt, " + N[1] + ": " + p[1] + " pt");
-            label3.Show(); // Display on User's Screen console 
-            label4.Show(); // Display on User's Screen console
+            turnLabel.Location = new System.Drawing.Point(30, 20);
+            scoreLabel.Location = new System.Drawing.Point(30, 50);
+            turnLabel.Text = "***  Next Turn is " + playerName[0] + "  ***";
+            scoreLabel.Text = playerName[0] + ": " + score[0] + " pt, " + playerName[1] + ": " + score[1] + " pt";
+            turnLabel.Show(); // Display on User's Screen console 
+            scoreLabel.Show(); // Display on User's Screen console
         }
 
         //   Release the used resources.
@@ -106,7 +103,7 @@ namespace CardGame
             label2 = new System.Windows.Forms.Label();
             textBox2 = new System.Windows.Forms.TextBox();
             this.SuspendLayout();
-            button1.Anchor = (System.Windows.Forms.AnchorStyles)((System.Windows.Forms.AnchorStyles.Bottom | System.Windows.Forms.AnchorStyles.Right)); // 位置は下、右に寄せる
+            button1.Anchor = System.Windows.Forms.AnchorStyles.Bottom | System.Windows.Forms.AnchorStyles.Right; // 位置は下、右に寄せる
             button1.Location = new System.Drawing.Point(331, 253); // Settings button Position
             button1.Name = "button1"; // button name
             button1.Size = new System.Drawing.Size(100, 28); // Size of button 

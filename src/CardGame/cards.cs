@@ -18,13 +18,13 @@ namespace CardGame
 
         // ************ createCard ************
         //   トランプの作成(それぞれjqkとA2~10に紐づく)
-        public card createCard(int intNum) // Create a card
+        public card createCard(int index) // Create a card
         {
             card card0 = new card();
             // Num runs 1..13 and Suit 0..3. Since 13 and 4 share no factor, indices 0..51 give
             // every Num/Suit pair exactly once. For example, i=14 gives Num 2, Suit 2.
-            card0.Num = 1 + intNum % 13;
-            card0.Suit = intNum % 4;
+            card0.Num = 1 + index % 13;
+            card0.Suit = index % 4;
             return card0;
         }
 
@@ -50,9 +50,9 @@ namespace CardGame
         {
             System.Random rnd = new Random();
             for (int i = 0; i < 52; i++) {
-                int randamRawCards = rnd.Next(52);
+                int randomIndex = rnd.Next(52);
                 // If x equals y, the card stays where it is.
-                this.exchangeCards(i, randamRawCards);
+                this.exchangeCards(i, randomIndex);
             }
 
         }

@@ -13,7 +13,7 @@ namespace CardGame.Tests
 
         public GameTests()
         {
-            Form1.p = new int[2];
+            Form1.score = new int[2];
             Form1.turn = 0;
             form.Show();
             form.Controls["textBox1"].Text = "Alice";
@@ -44,8 +44,8 @@ namespace CardGame.Tests
             Assert.Equal(52, table.Length);
             Assert.All(table, c => Assert.Equal("", c.Text));
             Assert.Equal(52, table.Select(c => c.Num * 4 + c.Suit).Distinct().Count());
-            Assert.Equal("***  Next Turn is Alice  ***", Form1.label3.Text);
-            Assert.Equal("Alice: 0 pt, Bob: 0 pt", Form1.label4.Text);
+            Assert.Equal("***  Next Turn is Alice  ***", Form1.turnLabel.Text);
+            Assert.Equal("Alice: 0 pt, Bob: 0 pt", Form1.scoreLabel.Text);
         }
 
         [Fact]
@@ -56,8 +56,8 @@ namespace CardGame.Tests
             Assert.NotEqual("", pair[0].Text);
             pair[1].PerformClick();
             Assert.False(pair[0].Visible || pair[1].Visible);
-            Assert.Equal("***  Next Turn is Alice  ***", Form1.label3.Text);
-            Assert.Equal("Alice: 2 pt, Bob: 0 pt", Form1.label4.Text);
+            Assert.Equal("***  Next Turn is Alice  ***", Form1.turnLabel.Text);
+            Assert.Equal("Alice: 2 pt, Bob: 0 pt", Form1.scoreLabel.Text);
 
             card[] miss = Miss();
             miss[0].PerformClick();
@@ -67,8 +67,8 @@ namespace CardGame.Tests
             Assert.Equal("", miss[0].Text);
             Assert.Equal("", miss[1].Text);
             Assert.True(miss[0].Visible && miss[1].Visible);
-            Assert.Equal("***  Next Turn is Bob  ***", Form1.label3.Text);
-            Assert.Equal("Alice: 2 pt, Bob: 0 pt", Form1.label4.Text);
+            Assert.Equal("***  Next Turn is Bob  ***", Form1.turnLabel.Text);
+            Assert.Equal("Alice: 2 pt, Bob: 0 pt", Form1.scoreLabel.Text);
         }
 
         [Fact]
@@ -78,7 +78,7 @@ namespace CardGame.Tests
             miss[0].PerformClick();
             miss[0].PerformClick();
             Assert.NotEqual("", miss[0].Text);
-            Assert.Equal("Alice: 0 pt, Bob: 0 pt", Form1.label4.Text);
+            Assert.Equal("Alice: 0 pt, Bob: 0 pt", Form1.scoreLabel.Text);
             miss[1].PerformClick();
             card other = table.First(c => c.Text == "");
             other.PerformClick();
@@ -114,7 +114,7 @@ namespace CardGame.Tests
                 foreach (card c in Pair()) c.PerformClick();
             }
             closer.Dispose();
-            Assert.Equal(2 * pairsBeforeMiss, Form1.p[0]);
+            Assert.Equal(2 * pairsBeforeMiss, Form1.score[0]);
             Assert.Contains(message, shown);
             Assert.True(form.IsDisposed || !form.Visible);
         }
