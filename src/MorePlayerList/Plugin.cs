@@ -9,7 +9,6 @@ using BepInEx.Logging;
 using HarmonyLib;
 using Photon.Realtime;
 using UnityEngine;
-using UnityEngine.PlayerLoop;
 
 namespace MorePlayerList
 {
@@ -207,22 +206,22 @@ namespace MorePlayerList
                 272,
                 new CodeInstruction(
                     OpCodes.Call,
-                    AccessTools.Method(typeof(LobbyPlayerList_Patch), nameof(GetY_1value))
+                    AccessTools.Method(typeof(LobbyPlayerList_Patch), nameof(GetYInterval))
                 )
             );
             // The value on the stack here is converted to float because IL Add needs both operands
-            // to match the float from GetY_2value.
+            // to match the float from GetYOffset.
             instructionList.Insert(274, new CodeInstruction(OpCodes.Conv_R4));
             instructionList.Insert(275, new CodeInstruction(OpCodes.Ldarg_0));
             instructionList.Insert(
                 276,
                 new CodeInstruction(
                     OpCodes.Call,
-                    AccessTools.Method(typeof(LobbyPlayerList_Patch), nameof(GetY_2value))
+                    AccessTools.Method(typeof(LobbyPlayerList_Patch), nameof(GetYOffset))
                 )
             );
             instructionList.Insert(277, new CodeInstruction(OpCodes.Add));
-            return instructionList.AsEnumerable();
+            return instructionList;
         }
 
         /// <summary>
@@ -232,17 +231,17 @@ namespace MorePlayerList
         public static float GetXvalue(MenuPlayerListed __instance)
         {
             FieldInfo fieldInfo_listSpot = AccessTools.Field(typeof(MenuPlayerListed), "listSpot");
-            int __listSpot = (int)fieldInfo_listSpot.GetValue(__instance);
+            int listSpot = (int)fieldInfo_listSpot.GetValue(__instance);
 
             switch (MorePlayerList.Lobby_List_Type.Value)
             {
                 case MorePlayerList.Lobby_ListType.Default:
-                    if (__listSpot >= 10)
+                    if (listSpot >= 10)
                         return 340;
                     break;
 
                 case MorePlayerList.Lobby_ListType.Large:
-                    if (__listSpot >= 7)
+                    if (listSpot >= 7)
                         return 340;
                     break;
 
@@ -250,7 +249,7 @@ namespace MorePlayerList
                     return 0;
 
                 case MorePlayerList.Lobby_ListType.Custom:
-                    if (__listSpot >= MorePlayerList.Custom_offsetplayer.Value)
+                    if (listSpot >= MorePlayerList.Custom_offsetplayer.Value)
                         return MorePlayerList.Custom_Xoffset.Value;
                     break;
             }
@@ -260,7 +259,7 @@ namespace MorePlayerList
         /// <summary>
         /// Row spacing between spots. The fallback 32 is reached only for values outside the enum.
         /// </summary>
-        public static int GetY_1value()
+        public static int GetYInterval()
         {
             switch (MorePlayerList.Lobby_List_Type.Value)
             {
@@ -284,20 +283,20 @@ namespace MorePlayerList
         /// Y offset added to each spot's computed Y. Default shifts spots 10 and up by 200. Large
         /// shifts spots 7 and up by 305 and every earlier spot by 5.
         /// </summary>
-        public static float GetY_2value(MenuPlayerListed __instance)
+        public static float GetYOffset(MenuPlayerListed __instance)
         {
             FieldInfo fieldInfo_listSpot = AccessTools.Field(typeof(MenuPlayerListed), "listSpot");
-            int __listSpot = (int)fieldInfo_listSpot.GetValue(__instance);
+            int listSpot = (int)fieldInfo_listSpot.GetValue(__instance);
 
             switch (MorePlayerList.Lobby_List_Type.Value)
             {
                 case MorePlayerList.Lobby_ListType.Default:
-                    if (__listSpot >= 10)
+                    if (listSpot >= 10)
                         return 200;
                     break;
 
                 case MorePlayerList.Lobby_ListType.Large:
-                    if (__listSpot >= 7)
+                    if (listSpot >= 7)
                     {
                         return 305;
                     }
@@ -305,10 +304,10 @@ namespace MorePlayerList
                     return 5;
                 case MorePlayerList.Lobby_ListType.Scroll:
                     // Called once per listed entry per frame, passing that entry's listSpot.
-                    return Scroll_value(__listSpot);
+                    return GetScrollValue(listSpot);
 
                 case MorePlayerList.Lobby_ListType.Custom:
-                    if (__listSpot >= MorePlayerList.Custom_offsetplayer.Value)
+                    if (listSpot >= MorePlayerList.Custom_offsetplayer.Value)
                         return MorePlayerList.Custom_Yoffset.Value;
                     break;
             }
@@ -320,22 +319,22 @@ namespace MorePlayerList
         /// list by the sum over all entries. With spots 0, 1 and 2 and an up arrow speed of 1, one
         /// frame adds 3 + 3 + 1.5 = 7.5.
         /// </summary>
-        public static float Scroll_value(int __playerCount)
+        public static float GetScrollValue(int listSpot)
         {
             // Spot 0 counts as 1 to avoid dividing by zero.
-            if (__playerCount == 0)
-                    __playerCount = 1;
+            if (listSpot == 0)
+                    listSpot = 1;
 
             float mouseScroll = Input.GetAxis("Mouse ScrollWheel");
             scroll_value +=
-                (mouseScroll * 200f * MorePlayerList.Scroll_Mousescrollspeed.Value) / __playerCount;
+                (mouseScroll * 200f * MorePlayerList.Scroll_Mousescrollspeed.Value) / listSpot;
 
             if (Input.GetKey(KeyCode.UpArrow))
                 scroll_value +=
-                    (3f * MorePlayerList.Scroll_Uparrowspeed.Value) / __playerCount;
+                    (3f * MorePlayerList.Scroll_Uparrowspeed.Value) / listSpot;
             if (Input.GetKey(KeyCode.DownArrow))
                 scroll_value -=
-                    (3f * MorePlayerList.Scroll_Downarrowspeed.Value) / __playerCount;
+                    (3f * MorePlayerList.Scroll_Downarrowspeed.Value) / listSpot;
 
             // GetKeyDown stays true for the whole frame, so every entry updated in that frame
             // returns 0.
@@ -374,21 +373,21 @@ namespace MorePlayerList
                 91,
                 new CodeInstruction(
                     OpCodes.Call,
-                    AccessTools.Method(typeof(EscPlayerList_Patch), nameof(GetY_1value))
+                    AccessTools.Method(typeof(EscPlayerList_Patch), nameof(GetYInterval))
                 )
             );
-            // This GetY_1value returns float, unlike the lobby version, and no Conv_R4 is inserted
+            // This GetYInterval returns float, unlike the lobby version, and no Conv_R4 is inserted
             // before this Add.
             instructionList.Insert(97, new CodeInstruction(OpCodes.Ldarg_0));
             instructionList.Insert(
                 98,
                 new CodeInstruction(
                     OpCodes.Call,
-                    AccessTools.Method(typeof(EscPlayerList_Patch), nameof(GetY_2value))
+                    AccessTools.Method(typeof(EscPlayerList_Patch), nameof(GetYOffset))
                 )
             );
             instructionList.Insert(99, new CodeInstruction(OpCodes.Add));
-            return instructionList.AsEnumerable();
+            return instructionList;
         }
 
         /// <summary>
@@ -399,15 +398,15 @@ namespace MorePlayerList
         {
             FieldInfo fieldInfo_playerMicGainSliders =
                 AccessTools.Field(typeof(MenuPageEsc), "playerMicGainSliders");
-            Dictionary<Photon.Realtime.Player, MenuSliderPlayerMicGain> __playerMicGainSliders =
+            Dictionary<Photon.Realtime.Player, MenuSliderPlayerMicGain> playerMicGainSliders =
                 (Dictionary<Photon.Realtime.Player, MenuSliderPlayerMicGain>)
                     fieldInfo_playerMicGainSliders.GetValue(__instance);
-            int __playerCount = __playerMicGainSliders.Count;
+            int playerCount = playerMicGainSliders.Count;
 
             switch (MorePlayerList.EscMenu_List_Type.Value)
             {
                 case MorePlayerList.EscMenu_ListType.Split:
-                    if (__playerCount >= 10)
+                    if (playerCount >= 10)
                         return -220;
                     return 20;
 
@@ -417,24 +416,24 @@ namespace MorePlayerList
             return 0;
         }
 
-        public static float GetY_1value()
+        public static float GetYInterval()
         {
             return 20;
         }
 
-        public static float GetY_2value(MenuPageEsc __instance)
+        public static float GetYOffset(MenuPageEsc __instance)
         {
             FieldInfo fieldInfo_playerMicGainSliders =
                 AccessTools.Field(typeof(MenuPageEsc), "playerMicGainSliders");
-            Dictionary<Photon.Realtime.Player, MenuSliderPlayerMicGain> __playerMicGainSliders =
+            Dictionary<Photon.Realtime.Player, MenuSliderPlayerMicGain> playerMicGainSliders =
                 (Dictionary<Photon.Realtime.Player, MenuSliderPlayerMicGain>)
                     fieldInfo_playerMicGainSliders.GetValue(__instance);
-            int __playerCount = __playerMicGainSliders.Count;
+            int playerCount = playerMicGainSliders.Count;
 
             switch (MorePlayerList.EscMenu_List_Type.Value)
             {
                 case MorePlayerList.EscMenu_ListType.Split:
-                    if (__playerCount >= 10)
+                    if (playerCount >= 10)
                         return -220;
                     return -20;
                 

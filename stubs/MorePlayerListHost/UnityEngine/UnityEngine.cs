@@ -79,11 +79,3 @@ namespace UnityEngine
         public static float deltaTime { get; set; }
     }
 }
-
-namespace UnityEngine.PlayerLoop
-{
-    // Plugin.cs imports this namespace; it uses none of its types.
-    public struct Update
-    {
-    }
-}
