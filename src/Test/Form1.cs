@@ -150,7 +150,7 @@ namespace Test
         
         private delegate void MessageHandler(Control control,string message);
 
-        private Gps gepees = new Gps();
+        private Gps gps = new Gps();
 
         public Form1()
         {
@@ -474,14 +474,14 @@ namespace Test
 
                                 else
                                 {
-                                    string Codigoo = "SELECT Codigo FROM clientes WHERE AcctId='" + EscapeSql(AcctId) + "'";
+                                    string ConsultCodigo = "SELECT Codigo FROM clientes WHERE AcctId='" + EscapeSql(AcctId) + "'";
                                     string Rutaa = "SELECT Ruta FROM clientes WHERE AcctId='" + EscapeSql(AcctId) + "'";
 
                                     if (con.OpenConnection() == true)
                                     {
-                                        string Codigoo1 = con.GetCodigo(Codigoo);
+                                        string CodigoAcct = con.GetCodigo(ConsultCodigo);
 
-                                        if (Codigoo1 == "false")
+                                        if (CodigoAcct == "false")
                                         {
                                             Rutaa = "WRG";
                                         }
@@ -512,7 +512,6 @@ namespace Test
             }
             catch (Exception ex)
             {
-                ex.ToString();
                 MessageBox.Show(ex.ToString());
             }
 
@@ -589,7 +588,6 @@ namespace Test
             }
             Cursor.Current = Cursors.Default;                  //restablecemos el cursor
             lblbusy.Text = "";
-            string str = ex.ToString();
             MessageBox.Show("Connection Error");
             PowerPolicyNotify(PPN_UNATTENDEDMODE, 0);          //Se deshabilita el modo sin asistencia
 
@@ -650,13 +648,11 @@ namespace Test
 
         }
 
-        private void gepees_DeviceStateChanged(object sender, DeviceStateChangedEventArgs args)
+        private void gps_DeviceStateChanged(object sender, DeviceStateChangedEventArgs args)
         {
-            MessageHandler handler = new MessageHandler(UpdateControl);
-            GpsDeviceState state = args.DeviceState;      
         }
 
-        private void gepees_LocationChanged(object sender, LocationChangedEventArgs args)
+        private void gps_LocationChanged(object sender, LocationChangedEventArgs args)
         {
             MessageHandler handler = new MessageHandler(UpdateControl);
             GpsPosition position = args.Position;
@@ -711,12 +707,12 @@ namespace Test
         }
         private void abrirgps()
         {
-            if (!gepees.Opened)
+            if (!gps.Opened)
             {
-                gepees.DeviceStateChanged += new DeviceStateChangedEventHandler(gepees_DeviceStateChanged);
-                gepees.LocationChanged += new LocationChangedEventHandler(gepees_LocationChanged);
+                gps.DeviceStateChanged += new DeviceStateChangedEventHandler(gps_DeviceStateChanged);
+                gps.LocationChanged += new LocationChangedEventHandler(gps_LocationChanged);
 
-                this.gepees.Open();
+                this.gps.Open();
                 statuscolor.BackColor = System.Drawing.Color.Goldenrod;
             }
 
@@ -724,11 +720,11 @@ namespace Test
 
         private void closegps()
         {
-            if (gepees.Opened)
+            if (gps.Opened)
             {
-                gepees.DeviceStateChanged -= new DeviceStateChangedEventHandler(gepees_DeviceStateChanged);
-                gepees.LocationChanged -= new LocationChangedEventHandler(gepees_LocationChanged);
-                this.gepees.Close();
+                gps.DeviceStateChanged -= new DeviceStateChangedEventHandler(gps_DeviceStateChanged);
+                gps.LocationChanged -= new LocationChangedEventHandler(gps_LocationChanged);
+                this.gps.Close();
                 statuscolor.BackColor = System.Drawing.Color.WhiteSmoke;
             }
         }

@@ -31,11 +31,6 @@ namespace Microsoft.WindowsMobile.Samples.Location
         public bool LongitudeValid { get { return valid; } }
     }
 
-    public class GpsDeviceState
-    {
-        internal GpsDeviceState() { }
-    }
-
     public class LocationChangedEventArgs : EventArgs
     {
         public LocationChangedEventArgs(GpsPosition position) { Position = position; }
@@ -45,9 +40,6 @@ namespace Microsoft.WindowsMobile.Samples.Location
 
     public class DeviceStateChangedEventArgs : EventArgs
     {
-        public DeviceStateChangedEventArgs(GpsDeviceState deviceState) { DeviceState = deviceState; }
-
-        public GpsDeviceState DeviceState { get; private set; }
     }
 
     public class Gps
@@ -82,7 +74,7 @@ namespace Microsoft.WindowsMobile.Samples.Location
         {
             DeviceStateChangedEventHandler state = DeviceStateChanged;
             if (state != null && !myStop.WaitOne(0))
-                state(this, new DeviceStateChangedEventArgs(new GpsDeviceState()));
+                state(this, new DeviceStateChangedEventArgs());
             while (!myStop.WaitOne(0))
             {
                 LocationChangedEventHandler location = LocationChanged;
