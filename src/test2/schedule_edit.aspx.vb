@@ -1675,7 +1675,7 @@ Partial Public Class schedule_edit
 
             If rs.Read() Then
                 lblTaskSubTitle.Text = Null2ZRS(DLookUp("Ma_SubTitle", "Ma_Task", "Ma_Id = " & Null2Int(rs("Ta_TaskId"))))
-                lblStatus.Text = getStatusName(Null2Int(rs("Ta_Status")), 2)
+                lblStatus.Text = getStatusName(Null2Int(rs("Ta_Status")), scrIdx.スケジュール編集)
                 ' lblApploval
                 lblApploval.Visible = False
                 lblApploval.Text = "未設定"

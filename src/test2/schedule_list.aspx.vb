@@ -108,7 +108,7 @@ Public Class schedule_list
             Dim newButton As New Button
             ' btnScheduleAdd_Click splits this ID on "_" and reads the year, month and day from
             ' parts 1 to 3. Keep the field order and the separator in step with that handler.
-            newButton.ID = "5_" & CurrentMonth.Year & "_" & _
+            newButton.ID = buttonType.スケジュール追加 & "_" & CurrentMonth.Year & "_" & _
                                   CurrentMonth.Month & "_" & _
                                   dayCounter.ToString
             newButton.Text = "新規"
@@ -125,8 +125,8 @@ Public Class schedule_list
             Dim i As Integer
             If UBound(schData) > 0 Then
                 For i = 1 To UBound(schData)
-                    mode = getmode(1)
-                    stxt &= getNewModeLink(1, _
+                    mode = getmode(scrIdx.スケジュール一覧)
+                    stxt &= getNewModeLink(scrIdx.スケジュール一覧, _
                                             mode, _
                                             schData(i).taskName, _
                                             schData(i).ScheduleAccount, schData(i).ScheduleId) & "<br />"
@@ -168,7 +168,7 @@ Public Class schedule_list
             stxt = ""
             If UBound(schData) > 0 Then
                 For i = 1 To UBound(schData)
-                    stxt &= getStatusName(schData(i).ScheduleStatus, 1) & "<br />"
+                    stxt &= getStatusName(schData(i).ScheduleStatus, scrIdx.スケジュール一覧) & "<br />"
                 Next
                 Lbl.Text = stxt.Substring(0, stxt.Length - 6)
             Else
@@ -486,7 +486,7 @@ Public Class schedule_list
                  " Values (" & account.ToString & ", " & id.ToString & ", " & memberId & ", Null, Null, Null, Null, Null, Null, Null)"
 
         If ExecuteSQL(sql, "") = True Then
-            Response.Redirect("schedule_edit.aspx?mode=" & 3 & "&id=" & id & "&account=" & account)
+            Response.Redirect("schedule_edit.aspx?mode=" & editMode.編集 & "&id=" & id & "&account=" & account)
         End If
 
     End Sub
